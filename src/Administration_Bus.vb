@@ -549,8 +549,8 @@ Public Class Administration_Bus
                     Cmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar).Value = IIf(UpdateRow.KodeTipeBus Is Nothing, DBNull.Value, UpdateRow.KodeTipeBus)
                     Cmd.Parameters.Add("@pNoPlatKendaraan", SqlDbType.VarChar).Value = IIf(UpdateRow.NoPlatKendaraan Is Nothing, DBNull.Value, UpdateRow.NoPlatKendaraan)
                     Cmd.Parameters.Add("@pTanggalBeli", SqlDbType.DateTime).Value = IIf(UpdateRow.TanggalBeli Is Nothing, DBNull.Value, UpdateRow.TanggalBeli)
-                    Cmd.Parameters.Add("@pKapasitasPenumpang", SqlDbType.Int).Value = IIf(UpdateRow.KapasitasPenumpang Is Nothing, DBNull.Value, UpdateRow.KapasitasPenumpang)
-                    Cmd.Parameters.Add("@pKapasitasBagasi", SqlDbType.Int).Value = IIf(UpdateRow.KapasitasBagasi Is Nothing, DBNull.Value, UpdateRow.KapasitasBagasi)
+                    Cmd.Parameters.Add("@pKapasitasPenumpang", SqlDbType.Int).Value = IIf(CObj(UpdateRow.KapasitasPenumpang) Is Nothing, DBNull.Value, UpdateRow.KapasitasPenumpang)
+                    Cmd.Parameters.Add("@pKapasitasBagasi", SqlDbType.Int).Value = IIf(CObj(UpdateRow.KapasitasBagasi) Is Nothing, DBNull.Value, UpdateRow.KapasitasBagasi)
                     Cmd.Parameters.Add("@pMerk", SqlDbType.VarChar).Value = IIf(UpdateRow.Merk Is Nothing, DBNull.Value, UpdateRow.Merk)
                     Cmd.Parameters.Add("@pHakKepemilikan", SqlDbType.VarChar).Value = IIf(UpdateRow.HakKepemilikan Is Nothing, DBNull.Value, UpdateRow.HakKepemilikan)
                     Cmd.Parameters.Add("@pTanggalSTNK", SqlDbType.DateTime).Value = IIf(UpdateRow.TanggalSTNK Is Nothing, DBNull.Value, UpdateRow.TanggalSTNK)
@@ -559,7 +559,7 @@ Public Class Administration_Bus
                     Cmd.Parameters.Add("@pCO", SqlDbType.DateTime).Value = UpdateRow.CO
                     Cmd.Parameters.Add("@pMB", SqlDbType.VarChar).Value = IIf(UpdateRow.MB Is Nothing, DBNull.Value, UpdateRow.MB)
                     Cmd.Parameters.Add("@pMO", SqlDbType.DateTime).Value = IIf(UpdateRow.MO Is Nothing, DBNull.Value, UpdateRow.MO)
-                    Cmd.Parameters.Add("@pKilometerAkhir", SqlDbType.Int).Value = IIf(UpdateRow.KilometerAkhir Is Nothing, DBNull.Value, UpdateRow.KilometerAkhir)
+                    Cmd.Parameters.Add("@pKilometerAkhir", SqlDbType.Int).Value = IIf(CObj(UpdateRow.KilometerAkhir) Is Nothing, DBNull.Value, UpdateRow.KilometerAkhir)
                     Dr = Cmd.ExecuteReader(CommandBehaviour)
                 Else
                     SqlTransObj.SqlCmd.Parameters.Clear()
@@ -568,8 +568,8 @@ Public Class Administration_Bus
                     SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar).Value = IIf(UpdateRow.KodeTipeBus Is Nothing, DBNull.Value, UpdateRow.KodeTipeBus)
                     SqlTransObj.SqlCmd.Parameters.Add("@pNoPlatKendaraan", SqlDbType.VarChar).Value = IIf(UpdateRow.NoPlatKendaraan Is Nothing, DBNull.Value, UpdateRow.NoPlatKendaraan)
                     SqlTransObj.SqlCmd.Parameters.Add("@pTanggalBeli", SqlDbType.DateTime).Value = IIf(UpdateRow.TanggalBeli Is Nothing, DBNull.Value, UpdateRow.TanggalBeli)
-                    SqlTransObj.SqlCmd.Parameters.Add("@pKapasitasPenumpang", SqlDbType.Int).Value = IIf(UpdateRow.KapasitasPenumpang Is Nothing, DBNull.Value, UpdateRow.KapasitasPenumpang)
-                    SqlTransObj.SqlCmd.Parameters.Add("@pKapasitasBagasi", SqlDbType.Int).Value = IIf(UpdateRow.KapasitasBagasi Is Nothing, DBNull.Value, UpdateRow.KapasitasBagasi)
+                    SqlTransObj.SqlCmd.Parameters.Add("@pKapasitasPenumpang", SqlDbType.Int).Value = IIf(CObj(UpdateRow.KapasitasPenumpang) Is Nothing, DBNull.Value, UpdateRow.KapasitasPenumpang)
+                    SqlTransObj.SqlCmd.Parameters.Add("@pKapasitasBagasi", SqlDbType.Int).Value = IIf(CObj(UpdateRow.KapasitasBagasi) Is Nothing, DBNull.Value, UpdateRow.KapasitasBagasi)
                     SqlTransObj.SqlCmd.Parameters.Add("@pMerk", SqlDbType.VarChar).Value = IIf(UpdateRow.Merk Is Nothing, DBNull.Value, UpdateRow.Merk)
                     SqlTransObj.SqlCmd.Parameters.Add("@pHakKepemilikan", SqlDbType.VarChar).Value = IIf(UpdateRow.HakKepemilikan Is Nothing, DBNull.Value, UpdateRow.HakKepemilikan)
                     SqlTransObj.SqlCmd.Parameters.Add("@pTanggalSTNK", SqlDbType.DateTime).Value = IIf(UpdateRow.TanggalSTNK Is Nothing, DBNull.Value, UpdateRow.TanggalSTNK)
@@ -578,7 +578,7 @@ Public Class Administration_Bus
                     SqlTransObj.SqlCmd.Parameters.Add("@pCO", SqlDbType.DateTime).Value = UpdateRow.CO
                     SqlTransObj.SqlCmd.Parameters.Add("@pMB", SqlDbType.VarChar).Value = IIf(UpdateRow.MB Is Nothing, DBNull.Value, UpdateRow.MB)
                     SqlTransObj.SqlCmd.Parameters.Add("@pMO", SqlDbType.DateTime).Value = IIf(UpdateRow.MO Is Nothing, DBNull.Value, UpdateRow.MO)
-                    SqlTransObj.SqlCmd.Parameters.Add("@pKilometerAkhir", SqlDbType.Int).Value = IIf(UpdateRow.KilometerAkhir Is Nothing, DBNull.Value, UpdateRow.KilometerAkhir)
+                    SqlTransObj.SqlCmd.Parameters.Add("@pKilometerAkhir", SqlDbType.Int).Value = IIf(CObj(UpdateRow.KilometerAkhir) Is Nothing, DBNull.Value, UpdateRow.KilometerAkhir)
                     Dr = SqlTransObj.SqlCmd.ExecuteReader
                 End If
                 methodResult.IsHasResult = AssignResult(Dr)

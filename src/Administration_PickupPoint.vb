@@ -801,8 +801,8 @@ Public Class Administration_PickupPoint
             dt.Columns.Add("MB")
             dt.Columns.Add("MO")
 
-            For Each row In InsertRow
-                dt.Rows.Add(row.RowArray)
+            For Each r In InsertRow
+                dt.Rows.Add(r.RowArray)
             Next
 
             If SqlTransObj Is Nothing Then

@@ -34,7 +34,7 @@ Public Class Helper_KodeBangkuBus
                 DT.Rows.Add(R.KodeTipeBus, R.KodeBangku)
             Next
             PrepareNewColName()
-            Return ReplaceColumnName(DT, SubColNameList)
+            Return Common.ReplaceColumnName(DT, SubColNameList)
         End Get
     End Property
 

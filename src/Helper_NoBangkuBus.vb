@@ -62,7 +62,7 @@ Public Class Helper_NoBangkuBus
 				dt.Rows.Add(r.NoUrut, r.KodeTipeBus, r.NoBangku)
 			Next
 			PrepareNewColName()
-			Return ReplaceColumnName(dt, SubColNameList)
+			Return Common.ReplaceColumnName(dt, SubColNameList)
 		End Get
 	End Property
 	

@@ -89,7 +89,7 @@ Public Class Security_WebUser
             Next
 
             PrepareNewColName()
-            Return ReplaceColumnName(DT, SubColNameList)
+            Return Common.ReplaceColumnName(DT, SubColNameList)
         End Get
     End Property
 

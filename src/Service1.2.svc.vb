@@ -19,13 +19,13 @@ Partial Public Class Service1
         Dim _prefix As String = ""
 
         If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
-            Dim admRute As New Administration_RuteLayanan(JaldeBex_Util.Common.ConnectionString)
-            Dim admPickup As New Administration_PickupPoint(JaldeBex_Util.Common.ConnectionString)
-            Dim admDestination As New Administration_DestinationPoint(JaldeBex_Util.Common.ConnectionString)
-            Dim ObjRute As New Process_Jadwal(JaldeBex_Util.Common.ConnectionString)
-            Dim prosTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
-            Dim secConfig As New Security_AppConfig(JaldeBex_Util.Common.ConnectionString)
-            Dim sqlPrice As New SqlRunnerEngine(JaldeBex_Util.Common.ConnectionString)
+            Dim admRute As New Administration_RuteLayanan(Common.ConnectionString)
+            Dim admPickup As New Administration_PickupPoint(Common.ConnectionString)
+            Dim admDestination As New Administration_DestinationPoint(Common.ConnectionString)
+            Dim ObjRute As New Process_Jadwal(Common.ConnectionString)
+            Dim prosTiket As New Process_Tiket(Common.ConnectionString)
+            Dim secConfig As New Security_AppConfig(Common.ConnectionString)
+            Dim sqlPrice As New SqlRunnerEngine(Common.ConnectionString)
             Dim tripCode As String = ""
             Dim ruteCode As String = ""
             Dim prefixBangku As String = ""
@@ -197,7 +197,7 @@ Partial Public Class Service1
                 If KodeTipeBus = "EDD-36" Or KodeTipeBus = "EXE-20" Or KodeTipeBus = "ESC-26" Then
                     Dim tipeBangku As String = ""
                     If KodeTipeBus = "EDD-36" Then
-                        Dim heldSeatNumber As New Helper_NoBangkuBus(JaldeBex_Util.Common.ConnectionString)
+                        Dim heldSeatNumber As New Helper_NoBangkuBus(Common.ConnectionString)
                         If heldSeatNumber.GetDataFilter(String.Format("KodeTipeBus='{0}' And NoBangku='{1}'", KodeTipeBus, EscapeSqlText(value.seat_number))).IsHasResult Then
                             If heldSeatNumber.Row.NoUrut >= 5 And heldSeatNumber.Row.NoUrut <= 32 Then
                                 tipeBangku = "REGULER"
@@ -216,13 +216,13 @@ Partial Public Class Service1
                     Else
                         tipeBangku = "SLEEPER"
                     End If
-                    Dim prosPriceRow = New ViewSchedulePrice(JaldeBex_Util.Common.ConnectionString)
+                    Dim prosPriceRow = New ViewSchedulePrice(Common.ConnectionString)
                     If prosPriceRow.GetDataFilter(String.Format("KodePerjalanan='{0}' and TipeBangku='{1}' And KodePickup='{2}' And KodeDestinasi='{3}' and KodeTipeBus='{4}'", tripCode, tipeBangku, EscapeSqlText(KodePickup), EscapeSqlText(KodeDestinasi), KodeTipeBus)).IsHasResult = True Then
                         selling_price = prosPriceRow.Row.Harga
                     End If
                 Else
                     Dim res = sqlPrice.SelectScript($"SELECT dbo.GETPRICEAPI('{tripCode}', '{EscapeSqlText(input_.pickup_point)}', '{EscapeSqlText(input_.dropoff_point)}') Harga")
-                    If res.Result = ProcessResult.SUCCESS Then
+                    If res.Result = RESULTTYPE.SUCCESS Then
                         selling_price = sqlPrice.RunnerDataSet.Tables(0).Rows(0).Item("Harga")
                     End If
                 End If
@@ -241,7 +241,7 @@ Partial Public Class Service1
 
                 ticketid += Right(tripCode, 4) & Asc(prefixBangku).ToString & value.seat_number
 
-                If prosTiket.Insert(ticketid, tripCode, prefixBangku & value.seat_number, value.name, input_.booking_contact.phone, selling_price, "No", Nothing, Nothing, KodePickup, KodeDestinasi, _prefix, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "No", _prefix, Now, Nothing, Nothing, bookingid, "BOOKED", value.id_number, value.id_type).Result <> ProcessResult.SUCCESS Then
+                If prosTiket.Insert(ticketid, tripCode, prefixBangku & value.seat_number, value.name, input_.booking_contact.phone, selling_price, "No", Nothing, Nothing, KodePickup, KodeDestinasi, _prefix, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "No", _prefix, Now, Nothing, Nothing, bookingid, "BOOKED", value.id_number, value.id_type).Result <> RESULTTYPE.SUCCESS Then
                     rsp.status = "FAILED"
                     If appId = "Traveloka" Then
                         rsp.status_code = "1004"
@@ -287,8 +287,8 @@ Partial Public Class Service1
         Dim rsp As New StatusTicket
 
         If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
-            Dim prosTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
-            Dim UpdateTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
+            Dim prosTiket As New Process_Tiket(Common.ConnectionString)
+            Dim UpdateTiket As New Process_Tiket(Common.ConnectionString)
             Dim prosTiketRow As Process_TiketRow
 
             Dim criteria As String = String.Format("BookingId='{0}'", EscapeSqlText(input_.booking_id))
@@ -340,8 +340,8 @@ Partial Public Class Service1
         Dim paging As List(Of PassengersTicket) = New List(Of PassengersTicket)
 
         If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
-            Dim prosTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
-            Dim UpdateTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
+            Dim prosTiket As New Process_Tiket(Common.ConnectionString)
+            Dim UpdateTiket As New Process_Tiket(Common.ConnectionString)
             Dim prosTiketRow As Process_TiketRow
 
             Dim criteria As String = String.Format("BookingId='{0}'", EscapeSqlText(input_.booking_id))
@@ -405,8 +405,8 @@ Partial Public Class Service1
         Dim rsp As New StatusTicket
 
         If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
-            Dim prosTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
-            Dim UpdateTiket As New Process_Tiket(JaldeBex_Util.Common.ConnectionString)
+            Dim prosTiket As New Process_Tiket(Common.ConnectionString)
+            Dim UpdateTiket As New Process_Tiket(Common.ConnectionString)
 
             Dim criteria As String = String.Format("BookingId='{0}'", EscapeSqlText(input_.booking_id))
 

@@ -32,7 +32,7 @@ Partial Public Class Service1
     ''' and status_code stay Nothing. If the query fails, status stays SUCCESS and vessels stays
     ''' Nothing.
     ''' </summary>
-    Public Function vessel_list() As StatusVessel
+    Public Function vessel_list() As StatusVessel Implements IFenleRenService.vessel_list
         ' Membaca header X-API-KEY yang ada pada request
         Dim ApiKey As String = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
         Dim RouteId As String = ""
@@ -54,7 +54,7 @@ Partial Public Class Service1
                     "WHERE J.OpenAPI='Yes' AND J.Status='Open' " & IIf(RouteId = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(RouteId = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
 
             Dim runner As New SqlRunnerEngine(Common.ConnectionString)
-            If runner.SelectScript(SqlScript).Result = ExecutionResult.ExecResult.Success Then
+            If runner.SelectScript(SqlScript).Result = RESULTTYPE.SUCCESS Then
 
                 For i As Integer = 0 To runner.RunnerDataSet.Tables(0).Rows.Count - 1
                     Dim vessel As New Vessels
@@ -97,7 +97,7 @@ Partial Public Class Service1
             ' DISTINCT can still return several routes for one trip code. Only the first row
             ' returned is used, and the query sets no order.
             SqlScript = $"SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE Tripcode = '{SqlEscape(TripCode)}' AND OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%'"
-            If runner.SelectScript(SqlScript).Result = ExecutionResult.ExecResult.Success AndAlso
+            If runner.SelectScript(SqlScript).Result = RESULTTYPE.SUCCESS AndAlso
                runner.RunnerDataSet.Tables(0).Rows.Count > 0 Then
                 KodeRute = runner.RunnerDataSet.Tables(0).Rows(0)("KodeRute")
             Else
@@ -127,7 +127,7 @@ Partial Public Class Service1
                     "INNER JOIN Administration_City DC ON DC.NamaKota=DP.DestinationPoint " +
                     $"WHERE JD.KodeRute='{KodeRute}' " +
                     "ORDER BY RouteType, NoUrutan"
-            If runner.SelectScript(SqlScript).Result = ExecutionResult.ExecResult.Success Then
+            If runner.SelectScript(SqlScript).Result = RESULTTYPE.SUCCESS Then
                 ' The sequence is renumbered across the combined list rather than taken from
                 ' NoUrutan. Three pickups and two destinations give 1 to 5.
                 Dim noUrutan = 1
@@ -170,7 +170,7 @@ Partial Public Class Service1
             Dim SqlScript As String = ""
             Dim KodeRute As String = ""
             SqlScript = $"SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE Tripcode = '{SqlEscape(TripCode)}' AND OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%'"
-            If runner.SelectScript(SqlScript).Result = ExecutionResult.ExecResult.Success AndAlso
+            If runner.SelectScript(SqlScript).Result = RESULTTYPE.SUCCESS AndAlso
                runner.RunnerDataSet.Tables(0).Rows.Count > 0 Then
                 KodeRute = runner.RunnerDataSet.Tables(0).Rows(0)("KodeRute")
             Else
@@ -196,7 +196,7 @@ Partial Public Class Service1
                     "INNER JOIN Administration_City DPC ON DPC.NamaKota=DP.DestinationPoint " +
                     $"WHERE R.KodeRute='{KodeRute}' " +
                     "ORDER BY P.NoUrutan "
-            If runner.SelectScript(SqlScript).Result = ExecutionResult.ExecResult.Success Then
+            If runner.SelectScript(SqlScript).Result = RESULTTYPE.SUCCESS Then
                 For i As Integer = 0 To runner.RunnerDataSet.Tables(0).Rows.Count - 1
                     Dim route As New Routes
                     route.pickup_point_id = runner.RunnerDataSet.Tables(0).Rows(i)("Origin")

@@ -73,7 +73,7 @@ Partial Public Class Service1
             End If
 
             ' Execute Query
-            If SqlRunner_.SelectScript(Script_).Result = ResultCode.SUCCESS Then
+            If SqlRunner_.SelectScript(Script_).Result = RESULTTYPE.SUCCESS Then
                 For i = 0 To SqlRunner_.RunnerDataSet.Tables(0).Rows.Count - 1
                     Dim Points_ = New Points
                     Points_.id = SqlRunner_.RunnerDataSet.Tables(0).Rows(i)("KodeKota")
@@ -153,7 +153,7 @@ Partial Public Class Service1
                         IIf(transName = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(transName = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
             End If
             Dim SqlRunner_ = New SqlRunnerEngine(ConnectionString)
-            If SqlRunner_.SelectScript(Query).Result = ResultCode.SUCCESS Then
+            If SqlRunner_.SelectScript(Query).Result = RESULTTYPE.SUCCESS Then
                 For i = 0 To SqlRunner_.RunnerDataSet.Tables(0).Rows.Count - 1
                     Dim TripCodes_ = New TripCodes
                     Dim TrajectStart_ = New TrajectStart
@@ -258,7 +258,7 @@ Partial Public Class Service1
             End If
 
 
-            If sqlRunner.SelectScript(String.Format(Query)).Result = ResultCode.SUCCESS Then
+            If sqlRunner.SelectScript(String.Format(Query)).Result = RESULTTYPE.SUCCESS Then
                 For i = 0 To sqlRunner.RunnerDataSet.Tables(0).Rows.Count - 1
                     Dim KodePickup = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("KodePickup")
                     Dim KodeDestinasi = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("KodeDestinasi")
