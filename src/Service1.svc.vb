@@ -233,7 +233,7 @@ Partial Public Class Service1
                 ' minus PotonganHarga with nulls taken as 0, so 150000 - 20000 = 130000. Only
                 ' departures later than GETDATE() are returned, and remaining seats come from
                 ' GETLEFTSEAT without an agent code.
-                Query = String.Format("SELECT FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalBerangkat, FORMAT(JD.WaktuKeberangkatan,'HH:mm') WaktuBerangkat, FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalSampai, FORMAT(DATEADD(hour, 2, JD.WaktuKeberangkatan),'HH:mm') WaktuSampai, B.KapasitasPenumpang, dbo.GETLEFTSEAT(JD.KodePerjalanan) SisaBangku, B.KodeTipeBus, (ISNULL(JD.Harga,0)-ISNULL(JD.PotonganHarga,0)) Harga, JD.Tripcode, JD.KodePerjalanan, RP.KodePickup, RD.KodeDestinasi " +
+                Query = String.Format("SELECT FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalBerangkat, FORMAT(JD.WaktuKeberangkatan,'HH:mm') WaktuBerangkat, FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalSampai, FORMAT(DATEADD(hour, 2, JD.WaktuKeberangkatan),'HH:mm') WaktuSampai, B.KapasitasPenumpang, dbo.GETLEFTSEAT(JD.KodePerjalanan) SisaBangku, B.KodeTipeBus, (ISNULL(JD.Harga,0)-ISNULL(JD.PotonganHarga,0)) Harga, JD.Tripcode, JD.KodePerjalanan, PC.KodeKota KodePickup, DC.KodeKota KodeDestinasi " +
                         "FROM View_Jadwal JD " +
                         "INNER JOIN Administration_Bus B ON B.KodeBus=JD.KodeBus " +
                         "INNER JOIN Administration_RuteLayanan R ON R.KodeRute=JD.KodeRute " +
@@ -248,7 +248,7 @@ Partial Public Class Service1
                 ' Both halves of this UNION must keep the same twelve columns in the same order,
                 ' because the rows are mapped by these names below. UNION also drops rows that are
                 ' equal in every column.
-                Query += String.Format("UNION SELECT FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalBerangkat, FORMAT(JD.WaktuKeberangkatan,'HH:mm') WaktuBerangkat, FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalSampai, FORMAT(DATEADD(hour, 2, JD.WaktuKeberangkatan),'HH:mm') WaktuSampai, B.KapasitasPenumpang, dbo.GETLEFTSEAT(JD.KodePerjalanan) SisaBangku, B.KodeTipeBus, (ISNULL(JD.Harga,0)-ISNULL(JD.PotonganHarga,0)) Harga, JD.Tripcode, JD.KodePerjalanan, RP.KodePickup, RD.KodeDestinasi " +
+                Query += String.Format("UNION SELECT FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalBerangkat, FORMAT(JD.WaktuKeberangkatan,'HH:mm') WaktuBerangkat, FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd') TanggalSampai, FORMAT(DATEADD(hour, 2, JD.WaktuKeberangkatan),'HH:mm') WaktuSampai, B.KapasitasPenumpang, dbo.GETLEFTSEAT(JD.KodePerjalanan) SisaBangku, B.KodeTipeBus, (ISNULL(JD.Harga,0)-ISNULL(JD.PotonganHarga,0)) Harga, JD.Tripcode, JD.KodePerjalanan, PC.KodeKota KodePickup, DC.KodeKota KodeDestinasi " +
                         "FROM View_Jadwal JD " +
                         "INNER JOIN Administration_Bus B ON B.KodeBus=JD.KodeBus " +
                         "INNER JOIN Administration_RuteLayanan R ON R.KodeRute=JD.KodeRute " +
