@@ -6,6 +6,7 @@ INSERT INTO Security_ApiKey (ApiKey, Note, CB, CO, RouteId) VALUES
 ('key-traveloka-gmjr', 'Traveloka', 'test', GETDATE(), 'GM-JR'),
 ('key-redbus-gm', 'Red Bus', 'test', GETDATE(), 'GM'),
 ('key-redbus-gmjr', 'Red Bus', 'test', GETDATE(), 'GM-JR'),
+('key-redbus-jr', 'Red Bus', 'test', GETDATE(), 'JR'),
 ('key-tux-gm', 'Tux', 'test', GETDATE(), 'GM'),
 ('key-tux-jr', 'Tux', 'test', GETDATE(), 'JR');
 INSERT INTO Security_AppConfig (ConfigKey, ConfigValue) VALUES
@@ -120,6 +121,7 @@ INSERT INTO Administration_RuteLayanan_Destination (KodeRute, KodeDestinasi, NoU
 ('R-EDD', 'D-SBY', 1, 'Yes'),
 ('R-EDD', 'D-BDG', 3, 'Yes'),
 ('R-ESC', 'D-MLG', 1, 'Yes'),
+('R-ESC', 'D-SBY', 2, 'Yes'),
 ('R-EXE', 'D-SBY', 1, 'Yes'),
 ('R-SHD', 'D-SBY', 1, 'Yes');
 INSERT INTO Administration_AgentRoute (KodeAgen, KodeRute) VALUES ('RDB0000', 'R-ESC');
@@ -143,6 +145,7 @@ INSERT INTO Process_Jadwal (KodePerjalanan, KodeRute, KodeBus, WaktuKeberangkata
 -- Tickets: (ticket, schedule, seat, name, booking, status, agent, scanned)
 INSERT INTO Process_Tiket (KodeTiket, KodePerjalanan, NomorBangku, NamaPenumpang, NoHP, Harga, ScanTiket, KodePickup, KodeDestinasi, KodeAgen, Refund, CB, CO, BookingId, BookingStatus, IdentityNo, IdentityType) VALUES
 ('KT-BOOKED', 'BS-SHD-1', 'S1', 'Ani', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-BOOKED', 'BOOKED', '3171000', 'KTP'),
+('KT-BOOKED2', 'BS-SHD-1', 'S3', 'Adi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-BOOKED2', 'BOOKED', '3171000', 'KTP'),
 ('KT-ISSUED', 'BS-SHD-1', 'S2', 'Budi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-ISSUED', 'ISSUED', '3171000', 'KTP'),
 ('KT-CANCELLED', 'BS-SHD-1', 'KT-CANCELLED', 'Citra', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-CANCELLED', 'CANCELLED', '3171000', 'KTP'),
 ('KT-RB-5H', 'BS-RB-5H', 'C3', 'Dewi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'RDB0000', 'No', 'RDB0000', GETDATE(), 'BO-RB-5H', 'ISSUED', '3171000', 'KTP'),
