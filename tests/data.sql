@@ -137,6 +137,8 @@ INSERT INTO Process_Jadwal (KodePerjalanan, KodeRute, KodeBus, WaktuKeberangkata
 ('BS-SHD-CLOSED', 'R-SHD', 'B-SHD', DATEADD(day, 3, GETDATE()), DATEADD(hour, 12, DATEADD(day, 3, GETDATE())), 'Closed', 'Yes', NULL, 'GM-CLOSED', 150000, 0),
 ('BS-SHD-NOAPI', 'R-SHD', 'B-SHD', DATEADD(day, 3, GETDATE()), DATEADD(hour, 12, DATEADD(day, 3, GETDATE())), 'Open', 'No', NULL, 'GM-NOAPI', 150000, 0),
 ('BS-SHD-SOON', 'R-SHD', 'B-SHD', DATEADD(minute, 30, GETDATE()), DATEADD(hour, 12, DATEADD(minute, 30, GETDATE())), 'Open', 'Yes', NULL, 'GM-SOON', 150000, 0),
+('BS-SHD-2', 'R-SHD', 'B-SHD', DATEADD(day, 4, GETDATE()), DATEADD(hour, 12, DATEADD(day, 4, GETDATE())), 'Open', 'Yes', NULL, 'GM-SHD', 150000, 0),
+('BJR-MED-2', 'R-JR', 'B-MED', DATEADD(day, 5, GETDATE()), DATEADD(hour, 12, DATEADD(day, 5, GETDATE())), 'Open', 'Yes', NULL, 'JR-MED', 120000, 20000),
 ('BJR-MED-1', 'R-JR', 'B-MED', DATEADD(day, 2, GETDATE()), DATEADD(hour, 12, DATEADD(day, 2, GETDATE())), 'Open', 'Yes', NULL, 'JR-MED', 120000, 20000),
 ('BS-RB-5H', 'R-ESC', NULL, DATEADD(hour, 5, GETDATE()), DATEADD(hour, 12, DATEADD(hour, 5, GETDATE())), 'Open', 'No', NULL, 'RB-5H', 200000, 0),
 ('BS-RB-18H', 'R-ESC', NULL, DATEADD(hour, 18, GETDATE()), DATEADD(hour, 12, DATEADD(hour, 18, GETDATE())), 'Open', 'No', NULL, 'RB-18H', 200000, 0),
@@ -146,6 +148,8 @@ INSERT INTO Process_Jadwal (KodePerjalanan, KodeRute, KodeBus, WaktuKeberangkata
 INSERT INTO Process_Tiket (KodeTiket, KodePerjalanan, NomorBangku, NamaPenumpang, NoHP, Harga, ScanTiket, KodePickup, KodeDestinasi, KodeAgen, Refund, CB, CO, BookingId, BookingStatus, IdentityNo, IdentityType) VALUES
 ('KT-BOOKED', 'BS-SHD-1', 'S1', 'Ani', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-BOOKED', 'BOOKED', '3171000', 'KTP'),
 ('KT-BOOKED2', 'BS-SHD-1', 'S3', 'Adi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-BOOKED2', 'BOOKED', '3171000', 'KTP'),
+('KT-SHD2-C', 'BS-SHD-2', 'KT-SHD2-C', 'Lina', '0812000', 200000, 'No', 'P-JKT', 'D-SBY', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-SHD2-C', 'CANCELLED', '3171000', 'KTP'),
+('KT-SHD2-I', 'BS-SHD-2', 'S4', 'Mira', '0812000', 200000, 'No', 'P-JKT', 'D-SBY', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-SHD2-I', 'ISSUED', '3171000', 'KTP'),
 ('KT-ISSUED', 'BS-SHD-1', 'S2', 'Budi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-ISSUED', 'ISSUED', '3171000', 'KTP'),
 ('KT-CANCELLED', 'BS-SHD-1', 'KT-CANCELLED', 'Citra', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-CANCELLED', 'CANCELLED', '3171000', 'KTP'),
 ('KT-RB-5H', 'BS-RB-5H', 'C3', 'Dewi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'RDB0000', 'No', 'RDB0000', GETDATE(), 'BO-RB-5H', 'ISSUED', '3171000', 'KTP'),
