@@ -29,7 +29,7 @@ Public Class CancellationTests
         Dim Answer = Cancel("BO-RB-50H")
         Assert.Equal("SUCCESS 0 CANCELLED BO-RB-50H", $"{Answer("status")} {Answer("status_code")} {Answer("result")} {Answer("cancelledPNR")}")
         ' 50 hours ahead falls in the third band (over 24 hours): 10% of 200000 is kept.
-        Assert.Equal(20000, CDbl(Answer("cancellationCharges")))
+        Assert.Equal(20000.0, CDbl(Answer("cancellationCharges")))
         Dim Row = Refund("C5")
         Assert.Matches("^RF" & Date.Now.ToString("yyMM") & "\d{4}$", CStr(Row("KodeRefund")))
         Assert.Equal("C5 200000 20000 RDB0000", $"{Row("NomorBangku")} {CDbl(Row("Harga"))} {CDbl(Row("RefundValue"))} {Row("KodeAgen")}")
@@ -42,8 +42,8 @@ Public Class CancellationTests
 
     <Fact>
     Public Sub Cancellation_ChargesByTheBandOfHoursLeftAndNumbersRefunds()
-        Assert.Equal(100000, CDbl(Cancel("BO-RB-5H")("cancellationCharges")))
-        Assert.Equal(50000, CDbl(Cancel("BO-RB-18H")("cancellationCharges")))
+        Assert.Equal(100000.0, CDbl(Cancel("BO-RB-5H")("cancellationCharges")))
+        Assert.Equal(50000.0, CDbl(Cancel("BO-RB-18H")("cancellationCharges")))
         Assert.Equal(CInt(CStr(Refund("C3")("KodeRefund")).Substring(6)) + 1, CInt(CStr(Refund("C4")("KodeRefund")).Substring(6)))
     End Sub
 

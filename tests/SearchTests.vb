@@ -34,7 +34,7 @@ Public Class SearchTests
         Dim Edd = Trip(Answer, "GM-EDD")
         Assert.Equal("19:00", CStr(Edd("departure_time")))
         Assert.Equal(Day(3) & " 09:00", CStr(Edd("arrival_date")) & " " & CStr(Edd("arrival_time")))
-        Assert.Equal(240000, CDbl(Edd("price")))
+        Assert.Equal(240000.0, CDbl(Edd("price")))
         Assert.Equal("EDD-36", CStr(Edd("vessel_id")))
         Assert.Equal({"REGULER 240000 3-A,3-B,3-C,3-D,4-A,4-B,4-C,4-D,5-A,5-B,5-C,5-D,6-A,6-B,6-C,6-D,7-A,7-B,7-C,7-D,8-A,8-B,9-A,9-B,10-A,10-B,11-A,11-B",
                       "EXECUTIVE 240000 1-A,1-B,2-A,2-B,SE-A,SE-B", "SLEEPER 240000 SL-A,SL-B"}, Classes(Edd))
@@ -62,7 +62,7 @@ Public Class SearchTests
     <Fact>
     Public Sub Search_JrTripsComeFromTheRouteCities()
         Dim Med = Trip(Search("key-traveloka-jr", "YOG", "SLO", 2), "JR-MED")
-        Assert.Equal(100000, CDbl(Med("price")))
+        Assert.Equal(100000.0, CDbl(Med("price")))
         Assert.Equal(30, CInt(Med("remaining_seat")))
         Assert.Equal(Date.Parse(CStr(Med("departure_time"))).AddHours(2).ToString("HH:mm"), CStr(Med("arrival_time")))
         Assert.Equal({"REGULER 100000 " & String.Join(",", Enumerable.Range(1, 30))}, Classes(Med))

@@ -16,6 +16,7 @@ Public Class TdsSession
 
     Private Enum ColumnType
         NVarChar
+        NVarCharMax
         Int4
         Int8
         Float
@@ -296,7 +297,7 @@ Public Class TdsSession
         If Present.Count > 0 AndAlso Present.All(Function(v) TypeOf v Is Long) Then Return ColumnType.Int8
         If Present.Count > 0 AndAlso Present.All(Function(v) TypeOf v Is Long OrElse TypeOf v Is Double) Then Return ColumnType.Float
         If Present.Count > 0 AndAlso Present.All(Function(v) TypeOf v Is String AndAlso Regex.IsMatch(CStr(v), "^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d(\.\d+)?$")) Then Return ColumnType.DateTime
-        Return ColumnType.NVarChar
+        Return If(Present.Any(Function(v) Convert.ToString(v, CultureInfo.InvariantCulture).Length > 4000), ColumnType.NVarCharMax, ColumnType.NVarChar)
     End Function
 
     Private Sub WriteRows(Result As StatementResult)
@@ -314,6 +315,7 @@ Public Class TdsSession
             Put(0, 0, 0, 0, 1, 0)
             Select Case Type
                 Case ColumnType.NVarChar : Put(&HE7, &H40, &H1F) : Put(Collation)
+                Case ColumnType.NVarCharMax : Put(&HE7, &HFF, &HFF) : Put(Collation)
                 Case ColumnType.Int4 : Put(&H26, 4)
                 Case ColumnType.Int8 : Put(&H26, 8)
                 Case ColumnType.Float : Put(&H6D, 8)
@@ -327,14 +329,20 @@ Public Class TdsSession
             For c = 0 To Row.Length - 1
                 Dim Value = Row(c)
                 If IsDBNull(Value) Then
-                    If Types(c) = ColumnType.NVarChar Then PutUShort(&HFFFF) Else Put(0)
+                    If Types(c) = ColumnType.NVarChar Then PutUShort(&HFFFF) Else If Types(c) = ColumnType.NVarCharMax Then Put(BitConverter.GetBytes(ULong.MaxValue)) Else Put(0)
                     Continue For
                 End If
                 Select Case Types(c)
                     Case ColumnType.NVarChar
-                        Dim Data = Encoding.Unicode.GetBytes(Left(Convert.ToString(Value, CultureInfo.InvariantCulture), 4000))
+                        Dim Data = Encoding.Unicode.GetBytes(Convert.ToString(Value, CultureInfo.InvariantCulture))
                         PutUShort(Data.Length)
                         Put(Data)
+                    Case ColumnType.NVarCharMax
+                        Dim Data = Encoding.Unicode.GetBytes(Convert.ToString(Value, CultureInfo.InvariantCulture))
+                        Put(BitConverter.GetBytes(CULng(Data.Length)))
+                        Put(BitConverter.GetBytes(Data.Length))
+                        Put(Data)
+                        Put(0, 0, 0, 0)
                     Case ColumnType.Int4 : Put(4) : Put(BitConverter.GetBytes(Convert.ToInt32(Value)))
                     Case ColumnType.Int8 : Put(8) : Put(BitConverter.GetBytes(Convert.ToInt64(Value)))
                     Case ColumnType.Float : Put(8) : Put(BitConverter.GetBytes(Convert.ToDouble(Value, CultureInfo.InvariantCulture)))
