@@ -81,7 +81,7 @@ Public Class BookingTests
         Assert.Equal(CInt(First.Substring(6, 5)) + 1, CInt(SecondId.Substring(6, 5)))
         Assert.Equal("45min", CStr(Second("booking_detail")("expiration")))
         Assert.Equal(800000.0, CDbl(Second("booking_detail")("total_price")))
-        Dim Tickets = Service.Sql($"SELECT KodeTiket, NomorBangku, KodePickup, KodeDestinasi, KodeAgen, BookingStatus FROM Process_Tiket WHERE BookingId = '{SecondId}' ORDER BY KodeTiket")
+        Dim Tickets = Service.Sql("SELECT KodeTiket, NomorBangku, KodePickup, KodeDestinasi, KodeAgen, BookingStatus FROM Process_Tiket WHERE BookingId = @p0 ORDER BY KodeTiket", SecondId)
         Assert.Equal(2, Tickets.Rows.Count)
         Dim Prefix = "KT" & Date.Now.ToString("yyMM")
         Dim Numbers = Tickets.Rows.Cast(Of DataRow)().Select(Function(r) CInt(CStr(r("KodeTiket")).Substring(6, 5))).ToArray()
@@ -97,7 +97,7 @@ Public Class BookingTests
         Assert.Matches("^BOJR" & Date.Now.ToString("yyMM") & "\d{10}$", BookingId)
         Assert.Equal(100000.0, CDbl(Answer("booking_detail")("passengers")(0)("selling_price")))
         Assert.Equal("30min", CStr(Answer("booking_detail")("expiration")))
-        Dim Row = Service.Sql($"SELECT KodeTiket, NomorBangku, KodePickup, KodeDestinasi FROM Process_Tiket WHERE BookingId = '{BookingId}'").Rows(0)
+        Dim Row = Service.Sql("SELECT KodeTiket, NomorBangku, KodePickup, KodeDestinasi FROM Process_Tiket WHERE BookingId = @p0", BookingId).Rows(0)
         Assert.Matches("^KTJR" & Date.Now.ToString("yyMM") & "\d{5}", CStr(Row("KodeTiket")))
         Assert.Equal("M7|YOG|SLO", $"{Row("NomorBangku")}|{Row("KodePickup")}|{Row("KodeDestinasi")}")
     End Sub

@@ -21,7 +21,7 @@ Public Class CancellationTests
 
     ' The refund row of a ticket's seat (each test ticket has its own seat).
     Private Function Refund(Seat As String) As DataRow
-        Return Service.Sql($"SELECT KodeRefund, NomorBangku, Harga, RefundValue, KodeAgen FROM Process_Refund WHERE NomorBangku = '{Seat}'").Rows(0)
+        Return Service.Sql("SELECT KodeRefund, NomorBangku, Harga, RefundValue, KodeAgen FROM Process_Refund WHERE NomorBangku = @p0", Seat).Rows(0)
     End Function
 
     <Fact>

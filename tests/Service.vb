@@ -96,11 +96,14 @@ Public Class Service
     End Function
 
     ''' <summary>Runs SQL on the database the service uses, for what no endpoint shows or sets.</summary>
-    Public Function Sql(Query As String) As DataTable
+    Public Function Sql(Query As String, ParamArray Values As String()) As DataTable
         Using Connection As New SqlConnection("Data Source=127.0.0.1,14330;Initial Catalog=POJALDEBEX;User ID=test;Password=test;Encrypt=false")
             Connection.Open()
             Dim Table As New DataTable
             Using Command As New SqlCommand(Query, Connection)
+                For i = 0 To Values.Length - 1
+                    Command.Parameters.Add("@p" & i, SqlDbType.VarChar).Value = Values(i)
+                Next
                 Table.Load(Command.ExecuteReader())
             End Using
             Return Table
