@@ -60,7 +60,6 @@ Public Module Program
             For Each Statement In SplitStatements(Batch)
                 Dim Result As New StatementResult With {.Command = Regex.Match(Statement, "^\s*(\w+)").Groups(1).Value.ToUpperInvariant()}
                 Results.Add(Result)
-                If Result.Command = "SET" Then Continue For
                 Using Cmd = Db.CreateCommand()
                     Cmd.CommandText = Translate(Statement)
                     For Each Parameter In Parameters
