@@ -36,7 +36,7 @@ Public Class CancellationTests
         Dim Ticket = Service.Sql("SELECT BookingStatus, Refund FROM Process_Tiket WHERE KodeTiket = 'KT-RB-50H'").Rows(0)
         Assert.Equal("CANCELLED Yes", $"{Ticket("BookingStatus")} {Ticket("Refund")}")
         Dim Departure = CDate(Service.Sql("SELECT WaktuKeberangkatan FROM Process_Jadwal WHERE KodePerjalanan = 'BS-RB-50H'").Rows(0)(0))
-        Assert.Contains($"Pnr=KT-RB-50H Nama=Fajar Kursi=C5 KotaAsal=Jakarta KotaTiba=Malang WaktuAsal={Departure:yyyy-MM-dd} Jam={Departure:HH:mm:ss}", String.Join(vbLf, Service.GateRefunds()))
+        Assert.EndsWith($"Pnr=KT-RB-50H Nama=Fajar Kursi=C5 KotaAsal=Jakarta KotaTiba=Malang WaktuAsal={Departure:yyyy-MM-dd} Jam={Departure:HH:mm:ss}", Service.GateRefund("KT-RB-50H", 10))
         Assert.Equal("NOT_FOUND", CStr(Cancel("BO-RB-50H")("result")))
     End Sub
 
@@ -58,14 +58,13 @@ Public Class CancellationTests
 
     <Fact>
     Public Sub Cancellation_TellsTheGateOnlyWhenItIsUsedAndSucceedsWithoutIt()
-        Dim Before = Service.GateRefunds().Count
         Service.Sql("UPDATE Security_AppConfig SET ConfigValue = 'No' WHERE ConfigKey = 'Use DIPASS Gate'")
         Try
             Assert.Equal("SUCCESS 0 CANCELLED", Cancelled("BO-RB-NOGATE"))
         Finally
             Service.Sql("UPDATE Security_AppConfig SET ConfigValue = 'Yes' WHERE ConfigKey = 'Use DIPASS Gate'")
         End Try
-        Assert.Equal(Before, Service.GateRefunds().Count)
+        Assert.Null(Service.GateRefund("KT-RB-NOGATE", 2))
         Service.StopGate()
         Try
             Assert.Equal("SUCCESS 0 CANCELLED", Cancelled("BO-RB-GATEDOWN"))

@@ -44,8 +44,12 @@ Public Class Service
                                                     If e.Data Is Nothing Then Return
                                                     SyncLock Output
                                                         Output.AppendLine(e.Data)
-                                                        If Lines IsNot Nothing Then Lines.Add(e.Data)
                                                     End SyncLock
+                                                    If Lines IsNot Nothing Then
+                                                        SyncLock Lines
+                                                            Lines.Add(e.Data)
+                                                        End SyncLock
+                                                    End If
                                                     If e.Data.Contains("listening") Then Listening.Set()
                                                 End Sub
         AddHandler Started_.ErrorDataReceived, Sub(sender, e)
@@ -72,11 +76,20 @@ Public Class Service
         Gate.WaitForExit()
     End Sub
 
-    ''' <summary>What the gate has printed of the refunds it accepted.</summary>
-    Public Function GateRefunds() As List(Of String)
-        SyncLock GateLines
-            Return GateLines.Where(Function(l) l.StartsWith("refund ")).ToList()
-        End SyncLock
+    ''' <summary>
+    ''' The line the gate printed for the refund of a ticket, waited for up to Seconds (its output
+    ''' reaches the tests a moment after it answers), or Nothing.
+    ''' </summary>
+    Public Function GateRefund(Pnr As String, Seconds As Integer) As String
+        Dim Until = Date.Now.AddSeconds(Seconds)
+        Do
+            SyncLock GateLines
+                Dim Line = GateLines.FirstOrDefault(Function(l) l.StartsWith("refund ") AndAlso l.Contains($"Pnr={Pnr} "))
+                If Line IsNot Nothing Then Return Line
+            End SyncLock
+            If Date.Now > Until Then Return Nothing
+            Thread.Sleep(50)
+        Loop
     End Function
 
     Public Function GetJson(ApiKey As String, Path As String) As JsonNode
