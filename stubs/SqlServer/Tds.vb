@@ -35,14 +35,19 @@ Public Class TdsSession
                 Dim Type As Byte
                 Dim Message = ReadMessage(Type)
                 If Message Is Nothing Then Exit Do
-                Select Case Type
-                    Case &H12 : PreLogin()
-                    Case &H10 : Login(Message)
-                    Case &H1 : Respond(Function() Program.Execute(Encoding.Unicode.GetString(Message, CInt(BitConverter.ToUInt32(Message, 0)), Message.Length - CInt(BitConverter.ToUInt32(Message, 0))), New Dictionary(Of String, Object)), False)
-                    Case &H3 : Rpc(Message)
-                    Case &H6 : WriteDone(&HFD, &H20, 0, 0) : Flush()
-                    Case Else : SendError("The SQL Server stand-in does not take requests of type " & Type)
-                End Select
+                Try
+                    Select Case Type
+                        Case &H12 : PreLogin()
+                        Case &H10 : Login(Message)
+                        Case &H1 : Respond(Function() Program.Execute(Encoding.Unicode.GetString(Message, CInt(BitConverter.ToUInt32(Message, 0)), Message.Length - CInt(BitConverter.ToUInt32(Message, 0))), New Dictionary(Of String, Object)), False)
+                        Case &H3 : Rpc(Message)
+                        Case &H6 : WriteDone(&HFD, &H20, 0, 0) : Flush()
+                        Case Else : SendError("The SQL Server stand-in does not take requests of type " & Type)
+                    End Select
+                Catch ex As InvalidDataException
+                    Output = New MemoryStream
+                    SendError(ex.Message)
+                End Try
             Loop
         Catch ex As IOException
         Finally
