@@ -44,7 +44,7 @@ Public Class TdsSession
                         Case &H6 : WriteDone(&HFD, &H20, 0, 0) : Flush()
                         Case Else : SendError("The SQL Server stand-in does not take requests of type " & Type)
                     End Select
-                Catch ex As InvalidDataException
+                Catch ex As Exception When TypeOf ex IsNot IOException
                     Output = New MemoryStream
                     SendError(ex.Message)
                 End Try
