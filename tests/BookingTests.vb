@@ -13,7 +13,7 @@ Public Class BookingTests
         Searches = New SearchTests(pService)
     End Sub
 
-    Private Function Book(ApiKey As String, TripCode As String, Departure As Date, Pickup As String, Dropoff As String, ParamArray Seats As String()) As JsonNode
+    Friend Function Book(ApiKey As String, TripCode As String, Departure As Date, Pickup As String, Dropoff As String, ParamArray Seats As String()) As JsonNode
         Return Service.PostJson(ApiKey, "booking", New With {
             .departure_date = Departure.ToString("yyyy-MM-dd"), .departure_time = Departure.ToString("HH:mm"),
             .pickup_point = Pickup, .dropoff_point = Dropoff, .tripcode = TripCode,
@@ -21,7 +21,7 @@ Public Class BookingTests
             .passengers = Seats.Select(Function(s) New With {.name = "Pax " & s, .seat_number = s, .id_type = "KTP", .id_number = "3171"}).ToArray()})
     End Function
 
-    Private Shared Function InDays(Days As Integer) As Date
+    Friend Shared Function InDays(Days As Integer) As Date
         Return Date.Today.AddDays(Days).AddHours(19)
     End Function
 

@@ -47,10 +47,7 @@ Public Class TicketTests
         AssertAnswer(Post("key-traveloka-gm", "cancelbooking", "BO-BOOKED"), "SUCCESS", "0", "CANCELLED")
         AssertAnswer(Post("key-traveloka-gm", "checkbooking", "BO-BOOKED"), "SUCCESS", "0", "CANCELLED")
         ' Seat 1 of BS-SHD-1 was BO-BOOKED's: it can be booked again.
-        Dim Departure = Date.Today.AddDays(3)
-        Dim Again = Service.PostJson("key-traveloka-gm", "booking", New With {
-            .departure_date = Departure.ToString("yyyy-MM-dd"), .departure_time = "19:00", .pickup_point = "JKT", .dropoff_point = "SBY", .tripcode = "GM-SHD",
-            .booking_contact = New With {.phone = "0811"}, .passengers = {New With {.name = "Nur", .seat_number = "1", .id_type = "KTP", .id_number = "1"}}})
+        Dim Again = New BookingTests(Service).Book("key-traveloka-gm", "GM-SHD", BookingTests.InDays(3), "JKT", "SBY", "1")
         Assert.Equal("SUCCESS", CStr(Again("status")))
     End Sub
 

@@ -113,6 +113,14 @@ Public Class TdsSession
         Put(Body)
     End Sub
 
+    Private Sub PutEnvChange(Type As Byte, NewValue As String, OldValue As String)
+        Dim Body As New List(Of Byte) From {Type, CByte(NewValue.Length)}
+        Body.AddRange(Encoding.Unicode.GetBytes(NewValue))
+        Body.Add(CByte(OldValue.Length))
+        Body.AddRange(Encoding.Unicode.GetBytes(OldValue))
+        PutToken(&HE3, Body.ToArray())
+    End Sub
+
     Private Sub WriteDone(Token As Byte, Status As Integer, Command As Integer, Count As Long)
         Put(Token)
         PutUShort(Status)
@@ -130,22 +138,10 @@ Public Class TdsSession
     Private Sub Login(Message As Byte())
         Dim Requested = BitConverter.ToInt32(Message, 8)
         Dim Database = Encoding.Unicode.GetString(Message, BitConverter.ToUInt16(Message, 68), BitConverter.ToUInt16(Message, 70) * 2)
-        Dim Env As New MemoryStream
-        Env.WriteByte(1)
-        Env.WriteByte(CByte(Database.Length))
-        Env.Write(Encoding.Unicode.GetBytes(Database))
-        Env.WriteByte(0)
-        PutToken(&HE3, Env.ToArray())
+        PutEnvChange(1, Database, "")
         PutToken(&HE3, {7, 5, Collation(0), Collation(1), Collation(2), Collation(3), Collation(4), 0})
         If Requested > 0 Then PacketSize = Requested
-        Dim Size = PacketSize.ToString(CultureInfo.InvariantCulture)
-        Env = New MemoryStream
-        Env.WriteByte(4)
-        Env.WriteByte(CByte(Size.Length))
-        Env.Write(Encoding.Unicode.GetBytes(Size))
-        Env.WriteByte(4)
-        Env.Write(Encoding.Unicode.GetBytes("4096"))
-        PutToken(&HE3, Env.ToArray())
+        PutEnvChange(4, PacketSize.ToString(CultureInfo.InvariantCulture), "4096")
         Dim Ack As New MemoryStream
         Ack.Write({1, &H74, 0, 0, 4})
         Ack.WriteByte(9)
