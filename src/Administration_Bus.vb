@@ -124,7 +124,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -169,7 +171,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -212,7 +216,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -255,7 +261,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -324,7 +332,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -365,7 +375,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -404,7 +416,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -443,7 +457,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -514,7 +530,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult
@@ -589,7 +607,9 @@ Public Class Administration_Bus
                 methodResult.MessageException = ex.Message
                 methodResult.Result = RESULTTYPE.FAILED
             End Try
+            If Dr IsNot Nothing Then Dr.Close()
             If SqlTransObj Is Nothing Then
+                Cmd.Connection.Close()
                 Cmd.Dispose()
             End If
             LastExecutionResult = methodResult
@@ -629,7 +649,9 @@ Public Class Administration_Bus
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = methodResult

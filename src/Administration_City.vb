@@ -130,7 +130,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -185,7 +187,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -233,7 +237,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -281,7 +287,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -352,7 +360,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -403,7 +413,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 		
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If 
 
@@ -447,7 +459,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
         
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -491,7 +505,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -553,7 +569,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
         
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -633,7 +651,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try
             
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 
@@ -677,7 +697,9 @@ Public Class Administration_City
 			Result.Result = RESULTTYPE.FAILED
 		End Try	
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing
+			Cmd.Connection.Close()
 			Cmd.Dispose()
 		End If
 

@@ -131,7 +131,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -177,7 +179,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -219,7 +223,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -261,7 +267,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -337,7 +345,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -379,7 +389,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -417,7 +429,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -455,7 +469,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -509,7 +525,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -594,7 +612,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -632,7 +652,9 @@ Public Class Administration_DestinationPoint
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
         LastExecutionResult = Result

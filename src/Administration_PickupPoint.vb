@@ -138,7 +138,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -198,7 +200,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -252,7 +256,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -306,7 +312,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -396,7 +404,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -452,7 +462,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -502,7 +514,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -552,7 +566,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -620,7 +636,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -724,7 +742,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 
@@ -774,7 +794,9 @@ Public Class Administration_PickupPoint
             result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            cmd.Connection.Close()
             cmd.Dispose()
         End If
 

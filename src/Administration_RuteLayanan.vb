@@ -149,7 +149,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -196,7 +198,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -239,7 +243,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -282,7 +288,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -397,7 +405,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -440,7 +450,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -479,7 +491,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -518,7 +532,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -595,7 +611,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -702,7 +720,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -741,7 +761,9 @@ Public Class Administration_RuteLayanan
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result

@@ -1,7 +1,7 @@
 Public Module Common
 
     Public ApplicationName As String = "FENLEREN SERVICE"
-    Public CommandTimeout As Integer = 60000
+    Public CommandTimeout As Integer = 60
     Public ConnectionString As String = My.Settings.POJALDEBEXConnectionString
     Public GemboxLicense As String = "YOUR-GEMBOX-LICENSE-KEY"
     Public DipassKey As String = "YOUR-DIPASS-KEY"

@@ -62,6 +62,8 @@ Public Class SqlRunnerEngine
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If SqlDataReader IsNot Nothing Then SqlDataReader.Close()
+        If SqlTransObj Is Nothing Then CmdObj.Connection.Close()
         If SqlTransObj Is Nothing Then CmdObj.Dispose()
 
         LastExecutionResult = Result
@@ -117,7 +119,7 @@ Public Class SqlRunnerEngine
 
                 For i = 0 To SqlDataReader.FieldCount - 1
                     If Not IsDBNull(SqlDataReader.GetValue(i)) Then
-                        Dim str As String = SqlDataReader.GetValue(i)
+                        Dim str As String = Convert.ToString(SqlDataReader.GetValue(i))
                         DataRowToInsert(i) = SqlDataReader.GetValue(i)
                     Else
                         DataRowToInsert(i) = DBNull.Value
@@ -136,6 +138,8 @@ Public Class SqlRunnerEngine
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If SqlDataReader IsNot Nothing Then SqlDataReader.Close()
+        If SqlTransObj Is Nothing Then CmdObj.Connection.Close()
         If SqlTransObj Is Nothing Then CmdObj.Dispose()
         LastExecutionResult = Result
         Return Result
@@ -176,7 +180,7 @@ Public Class SqlTrans
             End If
 
         Catch wx As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -186,9 +190,10 @@ Public Class SqlTrans
     Public Sub Commit()
         Try
             SqlTrn.Commit()
-            SqlTrn.Connection.Close()
+            SqlCon.Close()
         Catch wx As Exception
-
+            SqlCon.Close()
+            Throw
         End Try
     End Sub
 
@@ -199,7 +204,7 @@ Public Class SqlTrans
     Public Sub Rollback()
         Try
             SqlTrn.Rollback()
-            SqlTrn.Connection.Close()
+            SqlCon.Close()
         Catch wx As Exception
 
         End Try

@@ -96,7 +96,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -148,7 +150,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -196,7 +200,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -244,7 +250,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -296,7 +304,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -345,7 +355,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -389,7 +401,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -434,7 +448,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -487,7 +503,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -548,7 +566,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -592,7 +612,9 @@ Public Class Helper_KodeBangkuBus
             EResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 

@@ -124,7 +124,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -170,7 +172,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -217,7 +221,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -265,7 +271,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -323,7 +331,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -380,7 +390,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -422,7 +434,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -465,7 +479,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -507,7 +523,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -558,7 +576,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -617,7 +637,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -675,7 +697,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -722,7 +746,9 @@ Public Class Helper_NoBangkuBus
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED
 		End Try
+		If sqlDr IsNot Nothing Then sqlDr.Close()
 		If SqlTransObj Is Nothing Then
+			sqlComm.Connection.Close()
 			sqlComm.Dispose()
 		End If
 		LastExecutionResult = methodResult
@@ -811,13 +837,13 @@ Public Class Helper_NoBangkuBus
 	Private FHelper_NoBangkuBusSAF As String = "SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE {0};"
 	Private FHelper_NoBangkuBusSAFTOPN As String = "SELECT TOP {1} [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE {0};"
 	Private FHelper_NoBangkuBusSK As String = "SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE ;"
-	Private FHelper_NoBangkuBusI As String = "INSERT INTO [Helper_NoBangkuBus] ([NoUrut], [KodeTipeBus], [NoBangku]) VALUES (@pNoUrut, @pKodeTipeBus, @pNoBangku); SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE ;"
+	Private FHelper_NoBangkuBusI As String = "INSERT INTO [Helper_NoBangkuBus] ([NoUrut], [KodeTipeBus], [NoBangku]) VALUES (@pNoUrut, @pKodeTipeBus, @pNoBangku); SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE [KodeTipeBus] = @pKodeTipeBus AND [NoUrut] = @pNoUrut;"
 	Private FHelper_NoBangkuBusI_NS As String = "INSERT INTO [Helper_NoBangkuBus] ([NoUrut], [KodeTipeBus], [NoBangku]) VALUES (@pNoUrut, @pKodeTipeBus, @pNoBangku);"
 	Private FHelper_NoBangkuBusD As String = "SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE ; DELETE FROM [Helper_NoBangkuBus] WHERE ;"
 	Private FHelper_NoBangkuBusDF As String = "SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE {0}; DELETE FROM [Helper_NoBangkuBus] WHERE {0};"
 	Private FHelper_NoBangkuBusT As String = "TRUNCATE TABLE [Helper_NoBangkuBus];"
-	Private FHelper_NoBangkuBusU As String = "UPDATE [Helper_NoBangkuBus] SET [NoUrut] = @pNoUrut, [KodeTipeBus] = @pKodeTipeBus, [NoBangku] = @pNoBangku WHERE ; SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE ;"
-	Private FHelper_NoBangkuBusU_NS As String = "UPDATE [Helper_NoBangkuBus] SET [NoUrut] = @pNoUrut, [KodeTipeBus] = @pKodeTipeBus, [NoBangku] = @pNoBangku WHERE ;"
+	Private FHelper_NoBangkuBusU As String = "UPDATE [Helper_NoBangkuBus] SET [NoUrut] = @pNoUrut, [KodeTipeBus] = @pKodeTipeBus, [NoBangku] = @pNoBangku WHERE [KodeTipeBus] = @pKodeTipeBus AND [NoUrut] = @pNoUrut; SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE [KodeTipeBus] = @pKodeTipeBus AND [NoUrut] = @pNoUrut;"
+	Private FHelper_NoBangkuBusU_NS As String = "UPDATE [Helper_NoBangkuBus] SET [NoUrut] = @pNoUrut, [KodeTipeBus] = @pKodeTipeBus, [NoBangku] = @pNoBangku WHERE [KodeTipeBus] = @pKodeTipeBus AND [NoUrut] = @pNoUrut;"
 	Private FHelper_NoBangkuBusUF As String = "SELECT [NoUrut], [KodeTipeBus], [NoBangku] FROM [Helper_NoBangkuBus] WHERE {0}; UPDATE [Helper_NoBangkuBus] SET {1} WHERE {0};"
 
 End Class

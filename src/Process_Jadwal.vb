@@ -164,7 +164,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -213,7 +215,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -258,7 +262,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -303,7 +309,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -428,7 +436,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -473,7 +483,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -514,7 +526,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -555,7 +569,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -634,7 +650,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -768,7 +786,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult
@@ -810,7 +830,9 @@ Public Class Process_Jadwal
             mExecResult.MessageException = ex.Message
             mExecResult.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            MySQLCommand.Connection.Close()
             MySQLCommand.Dispose()
         End If
         LastExecutionResult = mExecResult

@@ -116,7 +116,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -170,7 +172,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -219,7 +223,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -268,7 +274,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -366,7 +374,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -416,7 +426,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -461,7 +473,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -506,7 +520,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -569,7 +585,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 
@@ -678,7 +696,9 @@ Public Class Process_Plotting
       ExecResult.Result = RESULTTYPE.FAILED
     End Try
 
+    If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
     If SqlTransObj Is Nothing Then
+      SqlCmdObj.Connection.Close()
       SqlCmdObj.Dispose()
     End If
 
@@ -723,7 +743,9 @@ Public Class Process_Plotting
 			ExecResult.Result = RESULTTYPE.FAILED
 		End Try
 
+		If SqlDrObj IsNot Nothing Then SqlDrObj.Close()
 		If SqlTransObj Is Nothing Then
+			SqlCmdObj.Connection.Close()
 			SqlCmdObj.Dispose()
 		End If
 

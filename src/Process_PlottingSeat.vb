@@ -100,7 +100,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -161,7 +163,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -215,7 +219,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -265,7 +271,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -324,7 +332,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -383,7 +393,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -429,7 +441,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -475,7 +489,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -541,7 +557,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -615,7 +633,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -662,7 +682,9 @@ Public Class Process_PlottingSeat
             ExecResult.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If (Me.SqlTransObj Is Nothing) Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 

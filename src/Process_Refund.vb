@@ -143,7 +143,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -169,6 +171,9 @@ Public Class Process_Refund
 			SqlTransObj.SqlCmd.CommandType = CommandType.Text
 			SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
 			SqlTransObj.SqlCmd.CommandText = Query
+			'Clean Parameters
+			SqlTransObj.SqlCmd.Parameters.Clear()
+			cmd = SqlTransObj.SqlCmd
 		End If
 
 		Try
@@ -179,9 +184,6 @@ Public Class Process_Refund
 			If SqlTransObj Is Nothing Then
 				Dr = cmd.ExecuteReader(CommandBehaviour)
 			Else
-				'Clean Parameters
-				SqlTransObj.SqlCmd.Parameters.Clear()
-
 				Dr = SqlTransObj.SqlCmd.ExecuteReader
 			End If
 			Result.IsHasResult = AssignResult(Dr)
@@ -199,7 +201,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -254,7 +258,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -280,6 +286,9 @@ Public Class Process_Refund
 			SqlTransObj.SqlCmd.CommandType = CommandType.Text
 			SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
 			SqlTransObj.SqlCmd.CommandText = String.Format(FProcess_RefundSAF, Filter)
+			'Clean Parameters
+			SqlTransObj.SqlCmd.Parameters.Clear()
+			cmd = SqlTransObj.SqlCmd
 		End If
 
 		Try
@@ -291,9 +300,6 @@ Public Class Process_Refund
 			If SqlTransObj Is Nothing Then
 				Dr = cmd.ExecuteReader(CommandBehaviour)
 			Else
-				'Clean Parameters
-				SqlTransObj.SqlCmd.Parameters.Clear()
-
 				Dr = SqlTransObj.SqlCmd.ExecuteReader
 			End If
 			Result.IsHasResult = AssignResult(Dr)
@@ -310,7 +316,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -361,7 +369,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -412,7 +422,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -529,7 +541,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -645,7 +659,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -697,7 +713,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -743,7 +761,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -789,7 +809,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -859,7 +881,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -983,7 +1007,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -1107,7 +1133,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 
@@ -1153,7 +1181,9 @@ Public Class Process_Refund
 			Result.Result = RESULTTYPE.FAILED
 		End Try
 
+		If Dr IsNot Nothing Then Dr.Close()
 		If SqlTransObj Is Nothing Then
+			cmd.Connection.Close()
 			cmd.Dispose()
 		End If
 

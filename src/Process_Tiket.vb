@@ -195,7 +195,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -252,7 +254,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -302,7 +306,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -351,7 +357,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -507,7 +515,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -563,7 +573,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -612,7 +624,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -660,7 +674,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -751,7 +767,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -916,7 +934,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution
@@ -964,7 +984,9 @@ Public Class Process_Tiket
 
         End Try
 
+        If SqlRead IsNot Nothing Then SqlRead.Close()
         If SqlTransObj Is Nothing Then
+            SqlCmd.Connection.Close()
             SqlCmd.Dispose()
         End If
         Me.LastExecutionResult = Execution

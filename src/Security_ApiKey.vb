@@ -103,7 +103,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -150,7 +152,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -192,7 +196,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -234,7 +240,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -293,7 +301,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -336,7 +346,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -374,7 +386,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -413,7 +427,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -469,7 +485,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -540,7 +558,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result
@@ -578,7 +598,9 @@ Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED
 End Try
+If Dr IsNot Nothing Then Dr.Close()
 If SqlTransObj Is Nothing Then
+Cmd.Connection.Close()
 Cmd.Dispose()
 End If
 LastExecutionResult = Result

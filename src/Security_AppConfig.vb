@@ -105,7 +105,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -150,7 +152,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -191,7 +195,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -232,7 +238,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -283,7 +291,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -324,7 +334,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -361,7 +373,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -398,7 +412,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -447,7 +463,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -502,7 +520,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet
@@ -539,7 +559,9 @@ Public Class Security_AppConfig
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED
         End Try
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = xRet

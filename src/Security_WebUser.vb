@@ -167,7 +167,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -217,7 +219,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -265,7 +269,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -314,7 +320,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -407,7 +415,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -453,7 +463,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -497,7 +509,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -541,7 +555,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -622,7 +638,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -721,7 +739,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 
@@ -765,7 +785,9 @@ Public Class Security_WebUser
             RES.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
 

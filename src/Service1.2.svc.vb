@@ -137,7 +137,8 @@ Partial Public Class Service1
 
             'Validate Seat Number
             For Each value In input_.passengers
-                If prosTiket.GetDataFilter(String.Format("KodePerjalanan='{0}' AND NomorBangku = '{1}'", tripCode, EscapeSqlText(prefixBangku & value.seat_number))).IsHasResult Then
+                If prosTiket.GetDataFilter(String.Format("KodePerjalanan='{0}' AND NomorBangku = '{1}'", tripCode, EscapeSqlText(prefixBangku & value.seat_number))).IsHasResult Or
+                   input_.passengers.Where(Function(p) p.seat_number = value.seat_number).Count() > 1 Then
                     rsp.status = "FAILED"
                     If appId = "Traveloka" Then
                         rsp.status_code = "1004"
@@ -194,6 +195,7 @@ Partial Public Class Service1
             Dim listPrice As List(Of PassengersOrder) = New List(Of PassengersOrder)()
 
             For Each value In input_.passengers
+                selling_price = 0
                 If KodeTipeBus = "EDD-36" Or KodeTipeBus = "EXE-20" Or KodeTipeBus = "ESC-26" Then
                     Dim tipeBangku As String = ""
                     If KodeTipeBus = "EDD-36" Then
@@ -242,6 +244,9 @@ Partial Public Class Service1
                 ticketid += Right(tripCode, 4) & Asc(prefixBangku).ToString & value.seat_number
 
                 If prosTiket.Insert(ticketid, tripCode, prefixBangku & value.seat_number, value.name, input_.booking_contact.phone, selling_price, "No", Nothing, Nothing, KodePickup, KodeDestinasi, _prefix, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "No", _prefix, Now, Nothing, Nothing, bookingid, "BOOKED", value.id_number, value.id_type).Result <> RESULTTYPE.SUCCESS Then
+                    For Each booked In listPrice
+                        prosTiket.DeleteByKey(tripCode, prefixBangku & booked.seat_number)
+                    Next
                     rsp.status = "FAILED"
                     If appId = "Traveloka" Then
                         rsp.status_code = "1004"
@@ -296,7 +301,11 @@ Partial Public Class Service1
             If prosTiket.GetDataFilter(criteria).IsHasResult = True Then
                 If prosTiket.Row.BookingStatus = "BOOKED" Then
                     For Each prosTiketRow In prosTiket.Rows
-                        UpdateTiket.UpdateFilter(String.Format("BookingId='{0}' AND KodeTiket='{1}'", EscapeSqlText(input_.booking_id), prosTiketRow.KodeTiket), "BookingStatus='CANCELLED', NomorBangku = '" & prosTiketRow.KodeTiket & "'")
+                        If UpdateTiket.UpdateFilter(String.Format("BookingId='{0}' AND KodeTiket='{1}'", EscapeSqlText(input_.booking_id), prosTiketRow.KodeTiket), "BookingStatus='CANCELLED', NomorBangku = '" & prosTiketRow.KodeTiket & "'").Result = RESULTTYPE.FAILED Then
+                            rsp.status = "FAILED"
+                            rsp.status_code = "500"
+                            Return rsp
+                        End If
                     Next
                     rsp.status = "SUCCESS"
                     rsp.status_code = "0"
@@ -348,7 +357,13 @@ Partial Public Class Service1
 
             If prosTiket.GetDataFilter(criteria).IsHasResult = True Then
                 If prosTiket.Row.BookingStatus = "BOOKED" Then
-                    UpdateTiket.UpdateFilter(String.Format("BookingId='{0}'", EscapeSqlText(input_.booking_id)), "BookingStatus='ISSUED'")
+                    If UpdateTiket.UpdateFilter(String.Format("BookingId='{0}'", EscapeSqlText(input_.booking_id)), "BookingStatus='ISSUED'").Result = RESULTTYPE.FAILED Then
+                        rsp.status = "FAILED"
+                        rsp.status_code = "500"
+                        rsp.booking_id = input_.booking_id
+                        rsp.passengers = paging
+                        Return rsp
+                    End If
                     rsp.status = "SUCCESS"
                     rsp.status_code = "0"
                     rsp.result = "ISSUED"

@@ -68,13 +68,13 @@ Public Class ViewSchedulePrice
     Private FViewSchedulePriceSAF As String = "SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE {0};"
     Private FViewSchedulePriceSAFTOPN As String = "SELECT TOP {1} [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE {0};"
     Private FViewSchedulePriceSK As String = "SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE ;"
-    Private FViewSchedulePriceI As String = "INSERT INTO [ViewSchedulePrice] ([KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga]) VALUES (@pKodePerjalanan, @pTipeBangku, @pKodeRute, @pKodeTipeBus, @pKodePickup, @pKodeDestinasi, @pHarga); SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE ;"
+    Private FViewSchedulePriceI As String = "INSERT INTO [ViewSchedulePrice] ([KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga]) VALUES (@pKodePerjalanan, @pTipeBangku, @pKodeRute, @pKodeTipeBus, @pKodePickup, @pKodeDestinasi, @pHarga); SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE [KodePerjalanan] = @pKodePerjalanan AND [TipeBangku] = @pTipeBangku AND [KodePickup] = @pKodePickup AND [KodeDestinasi] = @pKodeDestinasi;"
     Private FViewSchedulePriceI_NS As String = "INSERT INTO [ViewSchedulePrice] ([KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga]) VALUES (@pKodePerjalanan, @pTipeBangku, @pKodeRute, @pKodeTipeBus, @pKodePickup, @pKodeDestinasi, @pHarga);"
     Private FViewSchedulePriceD As String = "SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE ; DELETE FROM [ViewSchedulePrice] WHERE ;"
     Private FViewSchedulePriceDF As String = "SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE {0}; DELETE FROM [ViewSchedulePrice] WHERE {0};"
     Private FViewSchedulePriceT As String = "TRUNCATE TABLE [ViewSchedulePrice];"
-    Private FViewSchedulePriceU As String = "UPDATE [ViewSchedulePrice] SET [KodePerjalanan] = @pKodePerjalanan, [TipeBangku] = @pTipeBangku, [KodeRute] = @pKodeRute, [KodeTipeBus] = @pKodeTipeBus, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [Harga] = @pHarga WHERE ; SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE ;"
-    Private FViewSchedulePriceU_NS As String = "UPDATE [ViewSchedulePrice] SET [KodePerjalanan] = @pKodePerjalanan, [TipeBangku] = @pTipeBangku, [KodeRute] = @pKodeRute, [KodeTipeBus] = @pKodeTipeBus, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [Harga] = @pHarga WHERE ;"
+    Private FViewSchedulePriceU As String = "UPDATE [ViewSchedulePrice] SET [KodePerjalanan] = @pKodePerjalanan, [TipeBangku] = @pTipeBangku, [KodeRute] = @pKodeRute, [KodeTipeBus] = @pKodeTipeBus, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [Harga] = @pHarga WHERE [KodePerjalanan] = @pKodePerjalanan AND [TipeBangku] = @pTipeBangku AND [KodePickup] = @pKodePickup AND [KodeDestinasi] = @pKodeDestinasi; SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE [KodePerjalanan] = @pKodePerjalanan AND [TipeBangku] = @pTipeBangku AND [KodePickup] = @pKodePickup AND [KodeDestinasi] = @pKodeDestinasi;"
+    Private FViewSchedulePriceU_NS As String = "UPDATE [ViewSchedulePrice] SET [KodePerjalanan] = @pKodePerjalanan, [TipeBangku] = @pTipeBangku, [KodeRute] = @pKodeRute, [KodeTipeBus] = @pKodeTipeBus, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [Harga] = @pHarga WHERE [KodePerjalanan] = @pKodePerjalanan AND [TipeBangku] = @pTipeBangku AND [KodePickup] = @pKodePickup AND [KodeDestinasi] = @pKodeDestinasi;"
     Private FViewSchedulePriceUF As String = "SELECT [KodePerjalanan], [TipeBangku], [KodeRute], [KodeTipeBus], [KodePickup], [KodeDestinasi], [Harga] FROM [ViewSchedulePrice] WHERE {0}; UPDATE [ViewSchedulePrice] SET {1} WHERE {0};"
     Public Function GetData() As ExecutionResult
         Dim Result As New ExecutionResult
@@ -113,7 +113,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -157,7 +159,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -200,7 +204,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -243,7 +249,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
         End If
         LastExecutionResult = Result
@@ -311,7 +319,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -380,7 +390,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -420,7 +432,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -460,7 +474,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -500,7 +516,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -553,7 +571,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -622,7 +642,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -691,7 +713,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If
@@ -731,7 +755,9 @@ Public Class ViewSchedulePrice
             Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
+            Cmd.Connection.Close()
             Cmd.Dispose()
 
         End If

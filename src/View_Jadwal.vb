@@ -140,7 +140,7 @@ Public Class View_Jadwal
 
     Private FView_JadwalSK As String = "SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE ;"
 
-    Private FView_JadwalI As String = "INSERT INTO [View_Jadwal] ([KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN]) VALUES (@pKodePerjalanan, @pKodeRute, @pKodeBus, @pKodeDriver, @pKodeKenek, @pWaktuKeberangkatan, @pWaktuSampai, @pCatatan, @pKodeDriver2, @pStatus, @pCB, @pCO, @pMB, @pMO, @pOpenAPI, @pKodeJadwalRute, @pTripcode, @pKodeRestoran, @pWaktuTibaRestoran, @pHarga, @pPotonganHarga, @pTipeBangku, @pRN); SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE ;"
+    Private FView_JadwalI As String = "INSERT INTO [View_Jadwal] ([KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN]) VALUES (@pKodePerjalanan, @pKodeRute, @pKodeBus, @pKodeDriver, @pKodeKenek, @pWaktuKeberangkatan, @pWaktuSampai, @pCatatan, @pKodeDriver2, @pStatus, @pCB, @pCO, @pMB, @pMO, @pOpenAPI, @pKodeJadwalRute, @pTripcode, @pKodeRestoran, @pWaktuTibaRestoran, @pHarga, @pPotonganHarga, @pTipeBangku, @pRN); SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE [KodePerjalanan] = @pKodePerjalanan;"
     Private FView_JadwalI_NS As String = "INSERT INTO [View_Jadwal] ([KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN]) VALUES (@pKodePerjalanan, @pKodeRute, @pKodeBus, @pKodeDriver, @pKodeKenek, @pWaktuKeberangkatan, @pWaktuSampai, @pCatatan, @pKodeDriver2, @pStatus, @pCB, @pCO, @pMB, @pMO, @pOpenAPI, @pKodeJadwalRute, @pTripcode, @pKodeRestoran, @pWaktuTibaRestoran, @pHarga, @pPotonganHarga, @pTipeBangku, @pRN);"
     Private FView_JadwalD As String = "SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE ; DELETE FROM [View_Jadwal] WHERE ;"
 
@@ -148,8 +148,8 @@ Public Class View_Jadwal
 
     Private FView_JadwalT As String = "TRUNCATE TABLE [View_Jadwal];"
 
-    Private FView_JadwalU As String = "UPDATE [View_Jadwal] SET [KodePerjalanan] = @pKodePerjalanan, [KodeRute] = @pKodeRute, [KodeBus] = @pKodeBus, [KodeDriver] = @pKodeDriver, [KodeKenek] = @pKodeKenek, [WaktuKeberangkatan] = @pWaktuKeberangkatan, [WaktuSampai] = @pWaktuSampai, [Catatan] = @pCatatan, [KodeDriver2] = @pKodeDriver2, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [OpenAPI] = @pOpenAPI, [KodeJadwalRute] = @pKodeJadwalRute, [Tripcode] = @pTripcode, [KodeRestoran] = @pKodeRestoran, [WaktuTibaRestoran] = @pWaktuTibaRestoran, [Harga] = @pHarga, [PotonganHarga] = @pPotonganHarga, [TipeBangku] = @pTipeBangku, [RN] = @pRN WHERE ; SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE ;"
-    Private FView_JadwalU_NS As String = "UPDATE [View_Jadwal] SET [KodePerjalanan] = @pKodePerjalanan, [KodeRute] = @pKodeRute, [KodeBus] = @pKodeBus, [KodeDriver] = @pKodeDriver, [KodeKenek] = @pKodeKenek, [WaktuKeberangkatan] = @pWaktuKeberangkatan, [WaktuSampai] = @pWaktuSampai, [Catatan] = @pCatatan, [KodeDriver2] = @pKodeDriver2, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [OpenAPI] = @pOpenAPI, [KodeJadwalRute] = @pKodeJadwalRute, [Tripcode] = @pTripcode, [KodeRestoran] = @pKodeRestoran, [WaktuTibaRestoran] = @pWaktuTibaRestoran, [Harga] = @pHarga, [PotonganHarga] = @pPotonganHarga, [TipeBangku] = @pTipeBangku, [RN] = @pRN WHERE ;"
+    Private FView_JadwalU As String = "UPDATE [View_Jadwal] SET [KodePerjalanan] = @pKodePerjalanan, [KodeRute] = @pKodeRute, [KodeBus] = @pKodeBus, [KodeDriver] = @pKodeDriver, [KodeKenek] = @pKodeKenek, [WaktuKeberangkatan] = @pWaktuKeberangkatan, [WaktuSampai] = @pWaktuSampai, [Catatan] = @pCatatan, [KodeDriver2] = @pKodeDriver2, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [OpenAPI] = @pOpenAPI, [KodeJadwalRute] = @pKodeJadwalRute, [Tripcode] = @pTripcode, [KodeRestoran] = @pKodeRestoran, [WaktuTibaRestoran] = @pWaktuTibaRestoran, [Harga] = @pHarga, [PotonganHarga] = @pPotonganHarga, [TipeBangku] = @pTipeBangku, [RN] = @pRN WHERE [KodePerjalanan] = @pKodePerjalanan; SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE [KodePerjalanan] = @pKodePerjalanan;"
+    Private FView_JadwalU_NS As String = "UPDATE [View_Jadwal] SET [KodePerjalanan] = @pKodePerjalanan, [KodeRute] = @pKodeRute, [KodeBus] = @pKodeBus, [KodeDriver] = @pKodeDriver, [KodeKenek] = @pKodeKenek, [WaktuKeberangkatan] = @pWaktuKeberangkatan, [WaktuSampai] = @pWaktuSampai, [Catatan] = @pCatatan, [KodeDriver2] = @pKodeDriver2, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [OpenAPI] = @pOpenAPI, [KodeJadwalRute] = @pKodeJadwalRute, [Tripcode] = @pTripcode, [KodeRestoran] = @pKodeRestoran, [WaktuTibaRestoran] = @pWaktuTibaRestoran, [Harga] = @pHarga, [PotonganHarga] = @pPotonganHarga, [TipeBangku] = @pTipeBangku, [RN] = @pRN WHERE [KodePerjalanan] = @pKodePerjalanan;"
 
     Private FView_JadwalUF As String = "SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga], [TipeBangku], [RN] FROM [View_Jadwal] WHERE {0}; UPDATE [View_Jadwal] SET {1} WHERE {0};"
 
@@ -202,7 +202,9 @@ Public Class View_Jadwal
             _Result.Result = RESULTTYPE.FAILED
         End Try
 
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
 
@@ -258,7 +260,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -311,7 +315,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -361,7 +367,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -509,7 +517,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -653,7 +663,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -701,7 +713,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -748,7 +762,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -796,7 +812,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -882,7 +900,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -1026,7 +1046,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -1169,7 +1191,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result
@@ -1215,7 +1239,9 @@ Public Class View_Jadwal
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
         End Try
+        If _SqlDR IsNot Nothing Then _SqlDR.Close()
         If SqlTransObj Is Nothing Then
+            _SqlComm.Connection.Close()
             _SqlComm.Dispose()
         End If
         LastExecutionResult = _Result

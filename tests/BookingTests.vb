@@ -65,6 +65,9 @@ Public Class BookingTests
         AssertRefused(Book("key-redbus-gm", "GM-SHD", InDays(3), "JKT", "SBY", "2"), "500")
         AssertRefused(Book("key-traveloka-gm", "GM-SHD", InDays(3), "JKT", "SBY", "41"), "1004")
         AssertRefused(Book("key-traveloka-gm", "GM-EDD", InDays(2), "JKT", "SBY", "3-Z"), "1004")
+        ' A seat named twice in one request is refused, and no ticket is left holding it.
+        AssertRefused(Book("key-traveloka-gm", "GM-SHD", InDays(3), "JKT", "SBY", "9", "9"), "1004")
+        Assert.Equal(0, Service.Sql("SELECT KodeTiket FROM Process_Tiket WHERE KodePerjalanan = 'BS-SHD-1' AND NomorBangku = 'S9'").Rows.Count)
     End Sub
 
     <Fact>

@@ -52,6 +52,16 @@ Public Class TicketTests
     End Sub
 
     <Fact>
+    Public Sub IssueAndCancelBooking_FailWhenTheDatabaseRefusesTheChange()
+        ' The index refuses a second ticket of BO-REFUSED that is not BOOKED: issuing both tickets
+        ' fails whole, cancelling fails at the second ticket.
+        Service.Sql("CREATE UNIQUE INDEX RefusedChange ON Process_Tiket (BookingId) WHERE BookingId = 'BO-REFUSED' AND BookingStatus <> 'BOOKED'")
+        AssertAnswer(Post("key-tux-gm", "issuebooking", "BO-REFUSED"), "FAILED", "500", "")
+        AssertAnswer(Post("key-traveloka-gm", "checkbooking", "BO-REFUSED"), "SUCCESS", "0", "BOOKED")
+        AssertAnswer(Post("key-tux-gm", "cancelbooking", "BO-REFUSED"), "FAILED", "500", "")
+    End Sub
+
+    <Fact>
     Public Sub CancelBooking_RefusesIssuedCancelledAndUnknownBookings()
         AssertAnswer(Post("key-traveloka-gm", "cancelbooking", "BO-ISSUED"), "FAILED", "1006", "ALREADY_ISSUED")
         AssertAnswer(Post("key-tux-gm", "cancelbooking", "BO-CANCELLED"), "FAILED", "500", "ALREADY_CANCELLED")

@@ -148,6 +148,8 @@ INSERT INTO Process_Jadwal (KodePerjalanan, KodeRute, KodeBus, WaktuKeberangkata
 INSERT INTO Process_Tiket (KodeTiket, KodePerjalanan, NomorBangku, NamaPenumpang, NoHP, Harga, ScanTiket, KodePickup, KodeDestinasi, KodeAgen, Refund, CB, CO, BookingId, BookingStatus, IdentityNo, IdentityType) VALUES
 ('KT-BOOKED', 'BS-SHD-1', 'S1', 'Ani', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-BOOKED', 'BOOKED', '3171000', 'KTP'),
 ('KT-BOOKED2', 'BS-SHD-1', 'S3', 'Adi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-BOOKED2', 'BOOKED', '3171000', 'KTP'),
+('KT-REFUSED-1', 'BS-SHD-1', 'S5', 'Nina', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-REFUSED', 'BOOKED', '3171000', 'KTP'),
+('KT-REFUSED-2', 'BS-SHD-1', 'S6', 'Oki', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-REFUSED', 'BOOKED', '3171000', 'KTP'),
 ('KT-SHD2-C', 'BS-SHD-2', 'KT-SHD2-C', 'Lina', '0812000', 200000, 'No', 'P-JKT', 'D-SBY', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-SHD2-C', 'CANCELLED', '3171000', 'KTP'),
 ('KT-SHD2-I', 'BS-SHD-2', 'S4', 'Mira', '0812000', 200000, 'No', 'P-JKT', 'D-SBY', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-SHD2-I', 'ISSUED', '3171000', 'KTP'),
 ('KT-ISSUED', 'BS-SHD-1', 'S2', 'Budi', '0812000', 200000, 'No', 'P-JKT', 'D-MLG', 'TRA0000', 'No', 'TRA0000', GETDATE(), 'BO-ISSUED', 'ISSUED', '3171000', 'KTP'),
