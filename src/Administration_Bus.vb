@@ -84,7 +84,7 @@ Public Class Administration_Bus
     Dim FAdministration_BusD As String = "SELECT [KodeBus], [KodeTipeBus], [NoPlatKendaraan], [TanggalBeli], [KapasitasPenumpang], [KapasitasBagasi], [Merk], [HakKepemilikan], [TanggalSTNK], [Status], [CB], [CO], [MB], [MO], [KilometerAkhir] FROM [Administration_Bus] WHERE [KodeBus] = @pKodeBus; DELETE FROM [Administration_Bus] WHERE [KodeBus] = @pKodeBus;"
     Dim FAdministration_BusDF As String = "SELECT [KodeBus], [KodeTipeBus], [NoPlatKendaraan], [TanggalBeli], [KapasitasPenumpang], [KapasitasBagasi], [Merk], [HakKepemilikan], [TanggalSTNK], [Status], [CB], [CO], [MB], [MO], [KilometerAkhir] FROM [Administration_Bus] WHERE {0}; DELETE FROM [Administration_Bus] WHERE {0};"
     Dim FAdministration_BusT As String = "TRUNCATE TABLE [Administration_Bus];"
-    Dim FAdministration_BusU As String = "UPDATE [Administration_Bus] SET [KodeBus] = @ppkKodeBus, [KodeTipeBus] = @pKodeTipeBus, [NoPlatKendaraan] = @pNoPlatKendaraan, [TanggalBeli] = @pTanggalBeli, [KapasitasPenumpang] = @pKapasitasPenumpang, [KapasitasBagasi] = @pKapasitasBagasi, [Merk] = @pMerk, [HakKepemilikan] = @pHakKepemilikan, [TanggalSTNK] = @pTanggalSTNK, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [KilometerAkhir] = @pKilometerAkhir WHERE [KodeBus] = @pkKodeBus; SELECT [KodeBus], [KodeTipeBus], [NoPlatKendaraan], [TanggalBeli], [KapasitasPenumpang], [KapasitasBagasi], [Merk], [HakKepemilikan], [TanggalSTNK], [Status], [CB], [CO], [MB], [MO], [KilometerAkhir] FROM [Administration_Bus] WHERE [KodeBus] = @pkKodeBus;"
+    Dim FAdministration_BusU As String = "UPDATE [Administration_Bus] SET [KodeBus] = @ppkKodeBus, [KodeTipeBus] = @pKodeTipeBus, [NoPlatKendaraan] = @pNoPlatKendaraan, [TanggalBeli] = @pTanggalBeli, [KapasitasPenumpang] = @pKapasitasPenumpang, [KapasitasBagasi] = @pKapasitasBagasi, [Merk] = @pMerk, [HakKepemilikan] = @pHakKepemilikan, [TanggalSTNK] = @pTanggalSTNK, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [KilometerAkhir] = @pKilometerAkhir WHERE [KodeBus] = @pkKodeBus; SELECT [KodeBus], [KodeTipeBus], [NoPlatKendaraan], [TanggalBeli], [KapasitasPenumpang], [KapasitasBagasi], [Merk], [HakKepemilikan], [TanggalSTNK], [Status], [CB], [CO], [MB], [MO], [KilometerAkhir] FROM [Administration_Bus] WHERE [KodeBus] = @ppkKodeBus;"
     Dim FAdministration_BusUF As String = "SELECT [KodeBus], [KodeTipeBus], [NoPlatKendaraan], [TanggalBeli], [KapasitasPenumpang], [KapasitasBagasi], [Merk], [HakKepemilikan], [TanggalSTNK], [Status], [CB], [CO], [MB], [MO], [KilometerAkhir] FROM [Administration_Bus] WHERE {0}; UPDATE [Administration_Bus] SET {1} WHERE {0};"
 
 
@@ -495,6 +495,7 @@ Public Class Administration_Bus
             End If
             Rows.Clear()
             Do While Dr.Read()
+                methodResult.IsHasResult = True
                 UpdateRow.KodeBus = Dr(0)
                 UpdateRow.KodeTipeBus = IIf(Dr.IsDBNull(1), Nothing, Dr(1))
                 UpdateRow.NoPlatKendaraan = IIf(Dr.IsDBNull(2), Nothing, Dr(2))
@@ -525,7 +526,7 @@ Public Class Administration_Bus
             Loop
             Dr.Close()
             Dr = Nothing
-            methodResult.Result = RESULTTYPE.SUCCESS
+            methodResult.Result = If(methodResult.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch ex As Exception
             methodResult.MessageException = ex.Message
             methodResult.Result = RESULTTYPE.FAILED

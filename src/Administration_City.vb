@@ -27,7 +27,7 @@ Public Class Administration_City
     private FAdministration_CityD As String = "SELECT [KodeKota], [NamaKota], [CB], [CO], [MB], [MO] FROM [Administration_City] WHERE [KodeKota] = @pKodeKota; DELETE FROM [Administration_City] WHERE [KodeKota] = @pKodeKota;" 
     private FAdministration_CityDF As String = "SELECT [KodeKota], [NamaKota], [CB], [CO], [MB], [MO] FROM [Administration_City] WHERE {0}; DELETE FROM [Administration_City] WHERE {0};"
     private FAdministration_CityT As String = "TRUNCATE TABLE [Administration_City];" 
-    private FAdministration_CityU As String = "UPDATE [Administration_City] SET [KodeKota] = @ppkKodeKota, [NamaKota] = @pNamaKota, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeKota] = @pkKodeKota; SELECT [KodeKota], [NamaKota], [CB], [CO], [MB], [MO] FROM [Administration_City] WHERE [KodeKota] = @pkKodeKota;" 
+    private FAdministration_CityU As String = "UPDATE [Administration_City] SET [KodeKota] = @ppkKodeKota, [NamaKota] = @pNamaKota, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeKota] = @pkKodeKota; SELECT [KodeKota], [NamaKota], [CB], [CO], [MB], [MO] FROM [Administration_City] WHERE [KodeKota] = @ppkKodeKota;" 
     private FAdministration_CityUF As String = "SELECT [KodeKota], [NamaKota], [CB], [CO], [MB], [MO] FROM [Administration_City] WHERE {0}; UPDATE [Administration_City] SET {1} WHERE {0};" 
     #End Region
 
@@ -552,6 +552,7 @@ Public Class Administration_City
 			Me.Rows.Clear()
             
 			While Dr.Read()
+				Result.IsHasResult = True
 				UpdateRow.KodeKota  = CType(Dr(0), String)
 				UpdateRow.NamaKota  = CType(Iif(Dr.IsDBNull(1),Nothing,Dr(1)), String)
 				UpdateRow.CB  = CType(Dr(2), String)
@@ -563,7 +564,7 @@ Public Class Administration_City
 			Dr.Close()
 			Dr = Nothing
         
-			Result.Result = RESULTTYPE.SUCCESS
+			Result.Result = If(Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 		Catch ex As Exception
 			Result.MessageException = ex.Message
 			Result.Result = RESULTTYPE.FAILED

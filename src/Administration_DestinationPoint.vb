@@ -93,7 +93,7 @@ Public Class Administration_DestinationPoint
     Private FAdministration_DestinationPointDF As String = "SELECT [KodeDestinasi], [DestinationPoint], [AlamatDestinationPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_DestinationPoint] WHERE {0}; DELETE FROM [Administration_DestinationPoint] WHERE {0};"
     Private FAdministration_DestinationPointT As String = "TRUNCATE TABLE [Administration_DestinationPoint];"
 
-    Private FAdministration_DestinationPointU As String = "UPDATE [Administration_DestinationPoint] SET [KodeDestinasi] = @ppkKodeDestinasi, [DestinationPoint] = @pDestinationPoint, [AlamatDestinationPoint] = @pAlamatDestinationPoint, [DetailKontak] = @pDetailKontak, [NamaPIC] = @pNamaPIC, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeDestinasi] = @pkKodeDestinasi; SELECT [KodeDestinasi], [DestinationPoint], [AlamatDestinationPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_DestinationPoint] WHERE [KodeDestinasi] = @pkKodeDestinasi;"
+    Private FAdministration_DestinationPointU As String = "UPDATE [Administration_DestinationPoint] SET [KodeDestinasi] = @ppkKodeDestinasi, [DestinationPoint] = @pDestinationPoint, [AlamatDestinationPoint] = @pAlamatDestinationPoint, [DetailKontak] = @pDetailKontak, [NamaPIC] = @pNamaPIC, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeDestinasi] = @pkKodeDestinasi; SELECT [KodeDestinasi], [DestinationPoint], [AlamatDestinationPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_DestinationPoint] WHERE [KodeDestinasi] = @ppkKodeDestinasi;"
     Private FAdministration_DestinationPointUF As String = "SELECT [KodeDestinasi], [DestinationPoint], [AlamatDestinationPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_DestinationPoint] WHERE {0}; UPDATE [Administration_DestinationPoint] SET {1} WHERE {0};"
 
     Public Function GetData() As ExecutionResult
@@ -508,6 +508,7 @@ Public Class Administration_DestinationPoint
             End If
             Rows.Clear()
             While Dr.Read()
+                Result.IsHasResult = True
                 UpdateRow.KodeDestinasi = CType(Dr(0),String)
                 UpdateRow.DestinationPoint = CType(Dr(1),String)
                 UpdateRow.AlamatDestinationPoint = CType(Dr(2),String)
@@ -520,7 +521,7 @@ Public Class Administration_DestinationPoint
             End While
             Dr.Close()
             Dr = Nothing
-            Result.Result = RESULTTYPE.SUCCESS
+            Result.Result = If(Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch ex As Exception
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED

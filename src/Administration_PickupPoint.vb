@@ -81,7 +81,7 @@ Public Class Administration_PickupPoint
     Private FAdministration_PickupPointD As String = "SELECT [KodePickup], [PickupPoint], [AlamatPickupPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_PickupPoint] WHERE [KodePickup] = @pKodePickup; DELETE FROM [Administration_PickupPoint] WHERE [KodePickup] = @pKodePickup;"
     Private FAdministration_PickupPointDF As String = "SELECT [KodePickup], [PickupPoint], [AlamatPickupPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_PickupPoint] WHERE {0}; DELETE FROM [Administration_PickupPoint] WHERE {0};"
     Private FAdministration_PickupPointT As String = "TRUNCATE TABLE [Administration_PickupPoint];"
-    Private FAdministration_PickupPointU As String = "UPDATE [Administration_PickupPoint] SET [KodePickup] = @ppkKodePickup, [PickupPoint] = @pPickupPoint, [AlamatPickupPoint] = @pAlamatPickupPoint, [DetailKontak] = @pDetailKontak, [NamaPIC] = @pNamaPIC, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodePickup] = @pkKodePickup; SELECT [KodePickup], [PickupPoint], [AlamatPickupPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_PickupPoint] WHERE [KodePickup] = @pkKodePickup;"
+    Private FAdministration_PickupPointU As String = "UPDATE [Administration_PickupPoint] SET [KodePickup] = @ppkKodePickup, [PickupPoint] = @pPickupPoint, [AlamatPickupPoint] = @pAlamatPickupPoint, [DetailKontak] = @pDetailKontak, [NamaPIC] = @pNamaPIC, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodePickup] = @pkKodePickup; SELECT [KodePickup], [PickupPoint], [AlamatPickupPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_PickupPoint] WHERE [KodePickup] = @ppkKodePickup;"
     Private FAdministration_PickupPointUF As String = "SELECT [KodePickup], [PickupPoint], [AlamatPickupPoint], [DetailKontak], [NamaPIC], [CB], [CO], [MB], [MO] FROM [Administration_PickupPoint] WHERE {0}; UPDATE [Administration_PickupPoint] SET {1} WHERE {0};"
 
     Sub New(ByVal pConnectionString As String)
@@ -614,6 +614,7 @@ Public Class Administration_PickupPoint
 
             Rows.Clear()
             While Dr.Read
+                result.IsHasResult = True
 
                 UpdateRow.KodePickup = Dr(0)
                 UpdateRow.PickupPoint = Dr(1)
@@ -629,7 +630,7 @@ Public Class Administration_PickupPoint
             Dr.Close()
             Dr = Nothing
 
-            result.Result = RESULTTYPE.SUCCESS
+            result.Result = If(result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 
         Catch ex As Exception
             result.MessageException = ex.Message

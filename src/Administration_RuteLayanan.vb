@@ -26,7 +26,7 @@ Public Class Administration_RuteLayanan
     Private FAdministration_RuteLayananD As String = "SELECT [KodeRute], [KodeTipeBus], [Origin], [Destination], [HargaRekomendasi], [PotonganHarga], [Catatan], [Catatan2], [LamaPerjalanan], [UangMakan], [UangBekal], [CB], [CO], [MB], [MO] FROM [Administration_RuteLayanan] WHERE [KodeRute] = @pKodeRute; DELETE FROM [Administration_RuteLayanan] WHERE [KodeRute] = @pKodeRute;"
     Private FAdministration_RuteLayananDF As String = "SELECT [KodeRute], [KodeTipeBus], [Origin], [Destination], [HargaRekomendasi], [PotonganHarga], [Catatan], [Catatan2], [LamaPerjalanan], [UangMakan], [UangBekal], [CB], [CO], [MB], [MO] FROM [Administration_RuteLayanan] WHERE {0}; DELETE FROM [Administration_RuteLayanan] WHERE {0};"
     Private FAdministration_RuteLayananT As String = "TRUNCATE TABLE [Administration_RuteLayanan];"
-    Private FAdministration_RuteLayananU As String = "UPDATE [Administration_RuteLayanan] SET [KodeRute] = @ppkKodeRute, [KodeTipeBus] = @pKodeTipeBus, [Origin] = @pOrigin, [Destination] = @pDestination, [HargaRekomendasi] = @pHargaRekomendasi, [PotonganHarga] = @pPotonganHarga, [Catatan] = @pCatatan, [Catatan2] = @pCatatan2, [LamaPerjalanan] = @pLamaPerjalanan, [UangMakan] = @pUangMakan, [UangBekal] = @pUangBekal, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeRute] = @pkKodeRute; SELECT [KodeRute], [KodeTipeBus], [Origin], [Destination], [HargaRekomendasi], [PotonganHarga], [Catatan], [Catatan2], [LamaPerjalanan], [UangMakan], [UangBekal], [CB], [CO], [MB], [MO] FROM [Administration_RuteLayanan] WHERE [KodeRute] = @pkKodeRute;"
+    Private FAdministration_RuteLayananU As String = "UPDATE [Administration_RuteLayanan] SET [KodeRute] = @ppkKodeRute, [KodeTipeBus] = @pKodeTipeBus, [Origin] = @pOrigin, [Destination] = @pDestination, [HargaRekomendasi] = @pHargaRekomendasi, [PotonganHarga] = @pPotonganHarga, [Catatan] = @pCatatan, [Catatan2] = @pCatatan2, [LamaPerjalanan] = @pLamaPerjalanan, [UangMakan] = @pUangMakan, [UangBekal] = @pUangBekal, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeRute] = @pkKodeRute; SELECT [KodeRute], [KodeTipeBus], [Origin], [Destination], [HargaRekomendasi], [PotonganHarga], [Catatan], [Catatan2], [LamaPerjalanan], [UangMakan], [UangBekal], [CB], [CO], [MB], [MO] FROM [Administration_RuteLayanan] WHERE [KodeRute] = @ppkKodeRute;"
     Private FAdministration_RuteLayananUF As String = "SELECT [KodeRute], [KodeTipeBus], [Origin], [Destination], [HargaRekomendasi], [PotonganHarga], [Catatan], [Catatan2], [LamaPerjalanan], [UangMakan], [UangBekal], [CB], [CO], [MB], [MO] FROM [Administration_RuteLayanan] WHERE {0}; UPDATE [Administration_RuteLayanan] SET {1} WHERE {0};"
     ' Constructor
     Public Sub New(ByVal pConnectionString As String)
@@ -572,6 +572,7 @@ Public Class Administration_RuteLayanan
             End If
             Rows.Clear()
             While Dr.Read
+                Result.IsHasResult = True
                 UpdateRow.KodeRute = Dr.Item(0)
                 UpdateRow.KodeTipeBus = Dr.Item(1)
                 UpdateRow.Origin = Dr.Item(2)
@@ -606,7 +607,7 @@ Public Class Administration_RuteLayanan
             End While
             Dr.Close()
             Dr = Nothing
-            Result.Result = RESULTTYPE.SUCCESS
+            Result.Result = If(Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch e As Exception
             Result.MessageException = e.Message
             Result.Result = RESULTTYPE.FAILED

@@ -491,13 +491,14 @@ Public Class Helper_KodeBangkuBus
 
             Rows.Clear()
             While Dr.Read()
+                EResult.IsHasResult = True
                 UpdateRow.KodeTipeBus = Dr(0)
                 UpdateRow.KodeBangku = IIf(Dr.IsDBNull(1), Nothing, Dr(1))
             End While
 
             Dr.Close()
             Dr = Nothing
-            EResult.Result = RESULTTYPE.SUCCESS
+            EResult.Result = If(EResult.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch ex As Exception
             EResult.MessageException = ex.Message
             EResult.Result = RESULTTYPE.FAILED
@@ -697,6 +698,6 @@ Public Class Helper_KodeBangkuBus
     Private FHelper_KodeBangkuBusD As String = "SELECT [KodeTipeBus], [KodeBangku] FROM [Helper_KodeBangkuBus] WHERE [KodeTipeBus] = @pKodeTipeBus; DELETE FROM [Helper_KodeBangkuBus] WHERE [KodeTipeBus] = @pKodeTipeBus;"
     Private FHelper_KodeBangkuBusDF As String = "SELECT [KodeTipeBus], [KodeBangku] FROM [Helper_KodeBangkuBus] WHERE {0}; DELETE FROM [Helper_KodeBangkuBus] WHERE {0};"
     Private FHelper_KodeBangkuBusT As String = "TRUNCATE TABLE [Helper_KodeBangkuBus];"
-    Private FHelper_KodeBangkuBusU As String = "UPDATE [Helper_KodeBangkuBus] SET [KodeTipeBus] = @ppkKodeTipeBus, [KodeBangku] = @pKodeBangku WHERE [KodeTipeBus] = @pkKodeTipeBus; SELECT [KodeTipeBus], [KodeBangku] FROM [Helper_KodeBangkuBus] WHERE [KodeTipeBus] = @pkKodeTipeBus;"
+    Private FHelper_KodeBangkuBusU As String = "UPDATE [Helper_KodeBangkuBus] SET [KodeTipeBus] = @ppkKodeTipeBus, [KodeBangku] = @pKodeBangku WHERE [KodeTipeBus] = @pkKodeTipeBus; SELECT [KodeTipeBus], [KodeBangku] FROM [Helper_KodeBangkuBus] WHERE [KodeTipeBus] = @ppkKodeTipeBus;"
     Private FHelper_KodeBangkuBusUF As String = "SELECT [KodeTipeBus], [KodeBangku] FROM [Helper_KodeBangkuBus] WHERE {0}; UPDATE [Helper_KodeBangkuBus] SET {1} WHERE {0};"
 End Class

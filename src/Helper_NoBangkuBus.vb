@@ -561,6 +561,7 @@ Public Class Helper_NoBangkuBus
 			End If
 			Rows.Clear()
 			While sqlDr.Read()
+				methodResult.IsHasResult = True
 				If sqlDr.IsDBNull(0) Then
 					UpdateRow.NoUrut = 0
 				Else
@@ -571,7 +572,7 @@ Public Class Helper_NoBangkuBus
 			End While
 			sqlDr.Close()
 			sqlDr = Nothing
-			methodResult.Result = RESULTTYPE.SUCCESS
+			methodResult.Result = If(methodResult.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 		Catch ex As Exception
 			methodResult.MessageException = ex.Message
 			methodResult.Result = RESULTTYPE.FAILED

@@ -114,7 +114,7 @@ Public Class Process_Jadwal
     Private FProcess_JadwalD As String = "SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga] FROM [Process_Jadwal] WHERE [KodePerjalanan] = @pKodePerjalanan; DELETE FROM [Process_Jadwal] WHERE [KodePerjalanan] = @pKodePerjalanan;"
     Private FProcess_JadwalDF As String = "SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga] FROM [Process_Jadwal] WHERE {0}; DELETE FROM [Process_Jadwal] WHERE {0};"
     Private FProcess_JadwalT As String = "TRUNCATE TABLE [Process_Jadwal];"
-    Private FProcess_JadwalU As String = "UPDATE [Process_Jadwal] SET [KodePerjalanan] = @ppkKodePerjalanan, [KodeRute] = @pKodeRute, [KodeBus] = @pKodeBus, [KodeDriver] = @pKodeDriver, [KodeKenek] = @pKodeKenek, [WaktuKeberangkatan] = @pWaktuKeberangkatan, [WaktuSampai] = @pWaktuSampai, [Catatan] = @pCatatan, [KodeDriver2] = @pKodeDriver2, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [OpenAPI] = @pOpenAPI, [KodeJadwalRute] = @pKodeJadwalRute, [Tripcode] = @pTripcode, [KodeRestoran] = @pKodeRestoran, [WaktuTibaRestoran] = @pWaktuTibaRestoran, [Harga] = @pHarga, [PotonganHarga] = @pPotonganHarga WHERE [KodePerjalanan] = @pkKodePerjalanan; SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga] FROM [Process_Jadwal] WHERE [KodePerjalanan] = @pkKodePerjalanan;"
+    Private FProcess_JadwalU As String = "UPDATE [Process_Jadwal] SET [KodePerjalanan] = @ppkKodePerjalanan, [KodeRute] = @pKodeRute, [KodeBus] = @pKodeBus, [KodeDriver] = @pKodeDriver, [KodeKenek] = @pKodeKenek, [WaktuKeberangkatan] = @pWaktuKeberangkatan, [WaktuSampai] = @pWaktuSampai, [Catatan] = @pCatatan, [KodeDriver2] = @pKodeDriver2, [Status] = @pStatus, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO, [OpenAPI] = @pOpenAPI, [KodeJadwalRute] = @pKodeJadwalRute, [Tripcode] = @pTripcode, [KodeRestoran] = @pKodeRestoran, [WaktuTibaRestoran] = @pWaktuTibaRestoran, [Harga] = @pHarga, [PotonganHarga] = @pPotonganHarga WHERE [KodePerjalanan] = @pkKodePerjalanan; SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga] FROM [Process_Jadwal] WHERE [KodePerjalanan] = @ppkKodePerjalanan;"
     Private FProcess_JadwalUF As String = "SELECT [KodePerjalanan], [KodeRute], [KodeBus], [KodeDriver], [KodeKenek], [WaktuKeberangkatan], [WaktuSampai], [Catatan], [KodeDriver2], [Status], [CB], [CO], [MB], [MO], [OpenAPI], [KodeJadwalRute], [Tripcode], [KodeRestoran], [WaktuTibaRestoran], [Harga], [PotonganHarga] FROM [Process_Jadwal] WHERE {0}; UPDATE [Process_Jadwal] SET {1} WHERE {0};"
 
     Public Sub New(ByVal pConnectionString As String)
@@ -610,6 +610,7 @@ Public Class Process_Jadwal
 
             Rows.Clear()
             Do While Dr.Read()
+                mExecResult.IsHasResult = True
                 UpdateRow.KodePerjalanan = Dr(0)
                 UpdateRow.KodeRute = Dr(1)
                 UpdateRow.KodeBus = IIf(Dr.IsDBNull(2), Nothing, Dr(2))
@@ -644,7 +645,7 @@ Public Class Process_Jadwal
             Dr.Close()
             Dr = Nothing
 
-            mExecResult.Result = RESULTTYPE.SUCCESS
+            mExecResult.Result = If(mExecResult.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 
         Catch ex As Exception
             mExecResult.MessageException = ex.Message

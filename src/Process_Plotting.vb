@@ -567,6 +567,7 @@ Public Class Process_Plotting
 			Rows.Clear()
 
 			Do While SqlDrObj.Read()
+      ExecResult.IsHasResult = True
       UpdateRow.KodePlotting = SqlDrObj(0)
       UpdateRow.KodeAgen = IIf(SqlDrObj.IsDBNull(1), Nothing, SqlDrObj(1))
       UpdateRow.KodeJadwal = IIf(SqlDrObj.IsDBNull(2), Nothing, SqlDrObj(2))
@@ -579,7 +580,7 @@ Public Class Process_Plotting
 			Loop
 			SqlDrObj.Close()
 			SqlDrObj = Nothing
-			ExecResult.Result = RESULTTYPE.SUCCESS
+			ExecResult.Result = If(ExecResult.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 		Catch ex As Exception
 			ExecResult.MessageException = ex.Message
 			ExecResult.Result = RESULTTYPE.FAILED
@@ -705,7 +706,7 @@ Public Class Process_Plotting
     LastExecutionResult = ExecResult
     Return ExecResult
   End Function
-  Private FProcess_PlottingU As String = "UPDATE [Process_Plotting] SET [KodePlotting] = @ppkKodePlotting, [KodeAgen] = @pKodeAgen, [KodeJadwal] = @pKodeJadwal, [TanggalMulai] = @pTanggalMulai, [TanggalBerakhir] = @pTanggalBerakhir, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodePlotting] = @pkKodePlotting; SELECT [KodePlotting], [KodeAgen], [KodeJadwal], [TanggalMulai], [TanggalBerakhir], [CB], [CO], [MB], [MO] FROM [Process_Plotting] WHERE [KodePlotting] = @pkKodePlotting;"
+  Private FProcess_PlottingU As String = "UPDATE [Process_Plotting] SET [KodePlotting] = @ppkKodePlotting, [KodeAgen] = @pKodeAgen, [KodeJadwal] = @pKodeJadwal, [TanggalMulai] = @pTanggalMulai, [TanggalBerakhir] = @pTanggalBerakhir, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodePlotting] = @pkKodePlotting; SELECT [KodePlotting], [KodeAgen], [KodeJadwal], [TanggalMulai], [TanggalBerakhir], [CB], [CO], [MB], [MO] FROM [Process_Plotting] WHERE [KodePlotting] = @ppkKodePlotting;"
 
 	Public Function UpdateFilter(Filter As String, SetValues As String) As ExecutionResult
 		Dim ExecResult As New ExecutionResult

@@ -499,7 +499,7 @@ Public Class Process_PlottingSeat
         Return ExecResult
     End Function
 
-    Private FProcess_PlottingSeatU As String = "UPDATE [Process_PlottingSeat] SET [KodePlotting] = @ppkKodePlotting, [NoBangku] = @ppkNoBangku WHERE [KodePlotting] = @pkKodePlotting AND [NoBangku] = @pkNoBangku; SELECT [KodePlotting], [NoBangku] FROM [Process_PlottingSeat] WHERE [KodePlotting] = @pkKodePlotting AND [NoBangku] = @pkNoBangku;"
+    Private FProcess_PlottingSeatU As String = "UPDATE [Process_PlottingSeat] SET [KodePlotting] = @ppkKodePlotting, [NoBangku] = @ppkNoBangku WHERE [KodePlotting] = @pkKodePlotting AND [NoBangku] = @pkNoBangku; SELECT [KodePlotting], [NoBangku] FROM [Process_PlottingSeat] WHERE [KodePlotting] = @ppkKodePlotting AND [NoBangku] = @ppkNoBangku;"
 
     ''' <summary>
     ''' Get a single row to be updated into UpdateRow and keep
@@ -545,13 +545,14 @@ Public Class Process_PlottingSeat
             Me.Rows.Clear()
 
             While (Dr.Read())
+                ExecResult.IsHasResult = True
                 Me.UpdateRow.KodePlotting = CStr(Dr.Item(0))
                 Me.UpdateRow.NoBangku = CStr(Dr.Item(1))
             End While
             Dr.Close()
             Dr = Nothing
 
-            ExecResult.Result = RESULTTYPE.SUCCESS
+            ExecResult.Result = If(ExecResult.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch Ex As Exception
             ExecResult.MessageException = Ex.Message
             ExecResult.Result = RESULTTYPE.FAILED

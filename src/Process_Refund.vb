@@ -22,7 +22,7 @@ Public Class Process_Refund
 	Private FProcess_RefundD As String = "SELECT [KodeRefund], [KodePerjalanan], [NomorBangku], [NamaPenumpang], [NoHP], [Harga], [KodePickup], [KodeDestinasi], [KodeAgen], [RefundValue], [Confirmed], [ConfirmedBy], [ConfirmedOn], [CB], [CO], [MB], [MO] FROM [Process_Refund] WHERE [KodeRefund] = @pKodeRefund; DELETE FROM [Process_Refund] WHERE [KodeRefund] = @pKodeRefund;"
 	Private FProcess_RefundDF As String = "SELECT [KodeRefund], [KodePerjalanan], [NomorBangku], [NamaPenumpang], [NoHP], [Harga], [KodePickup], [KodeDestinasi], [KodeAgen], [RefundValue], [Confirmed], [ConfirmedBy], [ConfirmedOn], [CB], [CO], [MB], [MO] FROM [Process_Refund] WHERE {0}; DELETE FROM [Process_Refund] WHERE {0};"
 	Private FProcess_RefundT As String = "TRUNCATE TABLE [Process_Refund];"
-	Private FProcess_RefundU As String = "UPDATE [Process_Refund] SET [KodeRefund] = @ppkKodeRefund, [KodePerjalanan] = @pKodePerjalanan, [NomorBangku] = @pNomorBangku, [NamaPenumpang] = @pNamaPenumpang, [NoHP] = @pNoHP, [Harga] = @pHarga, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [KodeAgen] = @pKodeAgen, [RefundValue] = @pRefundValue, [Confirmed] = @pConfirmed, [ConfirmedBy] = @pConfirmedBy, [ConfirmedOn] = @pConfirmedOn, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeRefund] = @pkKodeRefund; SELECT [KodeRefund], [KodePerjalanan], [NomorBangku], [NamaPenumpang], [NoHP], [Harga], [KodePickup], [KodeDestinasi], [KodeAgen], [RefundValue], [Confirmed], [ConfirmedBy], [ConfirmedOn], [CB], [CO], [MB], [MO] FROM [Process_Refund] WHERE [KodeRefund] = @pkKodeRefund;"
+	Private FProcess_RefundU As String = "UPDATE [Process_Refund] SET [KodeRefund] = @ppkKodeRefund, [KodePerjalanan] = @pKodePerjalanan, [NomorBangku] = @pNomorBangku, [NamaPenumpang] = @pNamaPenumpang, [NoHP] = @pNoHP, [Harga] = @pHarga, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [KodeAgen] = @pKodeAgen, [RefundValue] = @pRefundValue, [Confirmed] = @pConfirmed, [ConfirmedBy] = @pConfirmedBy, [ConfirmedOn] = @pConfirmedOn, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeRefund] = @pkKodeRefund; SELECT [KodeRefund], [KodePerjalanan], [NomorBangku], [NamaPenumpang], [NoHP], [Harga], [KodePickup], [KodeDestinasi], [KodeAgen], [RefundValue], [Confirmed], [ConfirmedBy], [ConfirmedOn], [CB], [CO], [MB], [MO] FROM [Process_Refund] WHERE [KodeRefund] = @ppkKodeRefund;"
 	Private FProcess_RefundU_NS As String = "UPDATE [Process_Refund] SET [KodeRefund] = @ppkKodeRefund, [KodePerjalanan] = @pKodePerjalanan, [NomorBangku] = @pNomorBangku, [NamaPenumpang] = @pNamaPenumpang, [NoHP] = @pNoHP, [Harga] = @pHarga, [KodePickup] = @pKodePickup, [KodeDestinasi] = @pKodeDestinasi, [KodeAgen] = @pKodeAgen, [RefundValue] = @pRefundValue, [Confirmed] = @pConfirmed, [ConfirmedBy] = @pConfirmedBy, [ConfirmedOn] = @pConfirmedOn, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [KodeRefund] = @pkKodeRefund;"
 	Private FProcess_RefundUF As String = "SELECT [KodeRefund], [KodePerjalanan], [NomorBangku], [NamaPenumpang], [NoHP], [Harga], [KodePickup], [KodeDestinasi], [KodeAgen], [RefundValue], [Confirmed], [ConfirmedBy], [ConfirmedOn], [CB], [CO], [MB], [MO] FROM [Process_Refund] WHERE {0}; UPDATE [Process_Refund] SET {1} WHERE {0};"
 
@@ -855,6 +855,7 @@ Public Class Process_Refund
 
 			Rows.Clear()
 			While Dr.Read
+				Result.IsHasResult = True
 				UpdateRow.KodeRefund = Dr(0)
 				UpdateRow.KodePerjalanan = Dr(1)
 				UpdateRow.NomorBangku = Dr(2)
@@ -875,7 +876,7 @@ Public Class Process_Refund
 			End While
 			Dr.Close()
 			Dr = Nothing
-			Result.Result = RESULTTYPE.SUCCESS
+			Result.Result = If(Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 		Catch ex As Exception
 			Result.MessageException = ex.Message
 			Result.Result = RESULTTYPE.FAILED

@@ -57,8 +57,8 @@ Public Class Process_Tiket
 " WHERE [KodePerjalanan] = @pkKodePerjalanan AND [NomorBangku] = @pkNomorBangku; SELECT [KodeTiket], [KodePerjalanan], [NomorBangku]" & _
 ", [NamaPenumpang], [NoHP], [Harga], [ScanTiket], [TanggalScan], [ScanTiketBy], [KodePickup]" & _
 ", [KodeDestinasi], [KodeAgen], [ScanCheckPoint], [TanggalScanCP], [ScanCheckPointBy], [ScanKuponMakan]" & _
-", [TanggalScanKM], [ScanKuponMakanBy], [Refund], [CB], [CO], [MB], [MO], [BookingId], [BookingStatus], [IdentityNo], [IdentityType] FROM [Process_Tiket] WHERE [KodePerjalanan] = @pkKodePerjalanan" & _
-" AND [NomorBangku] = @pkNomorBangku;"
+", [TanggalScanKM], [ScanKuponMakanBy], [Refund], [CB], [CO], [MB], [MO], [BookingId], [BookingStatus], [IdentityNo], [IdentityType] FROM [Process_Tiket] WHERE [KodePerjalanan] = @ppkKodePerjalanan" & _
+" AND [NomorBangku] = @ppkNomorBangku;"
     Private FProcess_TiketUF As String = "SELECT [KodeTiket], [KodePerjalanan], [NomorBangku]" & _
 ", [NamaPenumpang], [NoHP], [Harga], [ScanTiket], [TanggalScan], [ScanTiketBy], [KodePickup]" & _
 ", [KodeDestinasi], [KodeAgen], [ScanCheckPoint], [TanggalScanCP], [ScanCheckPointBy], [ScanKuponMakan]" & _
@@ -722,6 +722,7 @@ Public Class Process_Tiket
 
             Me.Rows.Clear()
             While SqlRead.Read()
+                Execution.IsHasResult = True
                 Me.UpdateRow.KodeTiket = SqlRead(0)
                 Me.UpdateRow.KodePerjalanan = SqlRead(1)
                 Me.UpdateRow.NomorBangku = SqlRead(2)
@@ -757,7 +758,7 @@ Public Class Process_Tiket
             SqlRead.Close()
             SqlRead = Nothing
 
-            Execution.Result = RESULTTYPE.SUCCESS
+            Execution.Result = If(Execution.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 
 
         Catch ex As Exception

@@ -467,6 +467,7 @@ Dr = SqlTransObj.SqlCmd.ExecuteReader
 End If
 Rows.Clear()
 While Dr.Read
+Result.IsHasResult = True
 If Dr.IsDBNull(0) Then
 UpdateRow.Id = Nothing
 Else
@@ -480,7 +481,7 @@ UpdateRow.RouteId = IIf(Dr.IsDBNull(5), Nothing, Dr(5))
 End While
 Dr.Close()
 Dr = Nothing
-Result.Result = RESULTTYPE.SUCCESS
+Result.Result = If(Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 Catch ex As Exception
 Result.MessageException = ex.Message
 Result.Result = RESULTTYPE.FAILED

@@ -64,7 +64,7 @@ Public Class Security_AppConfig
     Private FSecurity_AppConfigT As String = "TRUNCATE TABLE [Security_AppConfig];"
 #End Region
 #Region "Update Prepare"
-    Private FSecurity_AppConfigU As String = "UPDATE [Security_AppConfig] SET [ConfigKey] = @ppkConfigKey, [ConfigValue] = @pConfigValue, [AvailableValue] = @pAvailableValue WHERE [ConfigKey] = @pkConfigKey; SELECT [ConfigKey], [ConfigValue], [AvailableValue] FROM [Security_AppConfig] WHERE [ConfigKey] = @pkConfigKey;"
+    Private FSecurity_AppConfigU As String = "UPDATE [Security_AppConfig] SET [ConfigKey] = @ppkConfigKey, [ConfigValue] = @pConfigValue, [AvailableValue] = @pAvailableValue WHERE [ConfigKey] = @pkConfigKey; SELECT [ConfigKey], [ConfigValue], [AvailableValue] FROM [Security_AppConfig] WHERE [ConfigKey] = @ppkConfigKey;"
     Private FSecurity_AppConfigUF As String = "SELECT [ConfigKey], [ConfigValue], [AvailableValue] FROM [Security_AppConfig] WHERE {0}; UPDATE [Security_AppConfig] SET {1} WHERE {0};"
     Private pkConfigKey As String = Nothing
 #End Region
@@ -452,13 +452,14 @@ Public Class Security_AppConfig
             End If
             Rows.Clear()
             Do While Dr.Read()
+                xRet.IsHasResult = True
                 UpdateRow.ConfigKey = Dr(0)
                 UpdateRow.ConfigValue = IIf(Dr.IsDBNull(1), Nothing, Dr(1))
                 UpdateRow.AvailableValue = IIf(Dr.IsDBNull(2), Nothing, Dr(2))
             Loop
             Dr.Close()
             Dr = Nothing
-            xRet.Result = RESULTTYPE.SUCCESS
+            xRet.Result = If(xRet.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch ex As Exception
             xRet.MessageException = ex.Message
             xRet.Result = RESULTTYPE.FAILED

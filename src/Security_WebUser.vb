@@ -111,7 +111,7 @@ Public Class Security_WebUser
     Private FSecurity_WebUserD As String = "SELECT [UserId], [UserFullName], [BranchCode], [EmployeeCode], [UserProfileId], [Password], [Biometric], [Email], [ForgotPassword], [ForgotPasswordToken], [MustChangePassword], [LastPasswordChange], [PreviousPassword1], [PreviousPassword2], [PreviousPassword3], [Suspended], [Active], [IsLoggedOut], [CurrentFailedLoginAttempt], [LastLogin], [CB], [CO], [MB], [MO] FROM [Security_WebUser] WHERE [UserId] = @pUserId; DELETE FROM [Security_WebUser] WHERE [UserId] = @pUserId;"
     Private FSecurity_WebUserDF As String = "SELECT [UserId], [UserFullName], [BranchCode], [EmployeeCode], [UserProfileId], [Password], [Biometric], [Email], [ForgotPassword], [ForgotPasswordToken], [MustChangePassword], [LastPasswordChange], [PreviousPassword1], [PreviousPassword2], [PreviousPassword3], [Suspended], [Active], [IsLoggedOut], [CurrentFailedLoginAttempt], [LastLogin], [CB], [CO], [MB], [MO] FROM [Security_WebUser] WHERE {0}; DELETE FROM [Security_WebUser] WHERE {0};"
     Private FSecurity_WebUserT As String = "TRUNCATE TABLE [Security_WebUser];"
-    Private FSecurity_WebUserU As String = "UPDATE [Security_WebUser] SET [UserId] = @ppkUserId, [UserFullName] = @pUserFullName, [BranchCode] = @pBranchCode, [EmployeeCode] = @pEmployeeCode, [UserProfileId] = @pUserProfileId, [Password] = @pPassword, [Biometric] = @pBiometric, [Email] = @pEmail, [ForgotPassword] = @pForgotPassword, [ForgotPasswordToken] = @pForgotPasswordToken, [MustChangePassword] = @pMustChangePassword, [LastPasswordChange] = @pLastPasswordChange, [PreviousPassword1] = @pPreviousPassword1, [PreviousPassword2] = @pPreviousPassword2, [PreviousPassword3] = @pPreviousPassword3, [Suspended] = @pSuspended, [Active] = @pActive, [IsLoggedOut] = @pIsLoggedOut, [CurrentFailedLoginAttempt] = @pCurrentFailedLoginAttempt, [LastLogin] = @pLastLogin, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [UserId] = @pkUserId; SELECT [UserId], [UserFullName], [BranchCode], [EmployeeCode], [UserProfileId], [Password], [Biometric], [Email], [ForgotPassword], [ForgotPasswordToken], [MustChangePassword], [LastPasswordChange], [PreviousPassword1], [PreviousPassword2], [PreviousPassword3], [Suspended], [Active], [IsLoggedOut], [CurrentFailedLoginAttempt], [LastLogin], [CB], [CO], [MB], [MO] FROM [Security_WebUser] WHERE [UserId] = @pkUserId;"
+    Private FSecurity_WebUserU As String = "UPDATE [Security_WebUser] SET [UserId] = @ppkUserId, [UserFullName] = @pUserFullName, [BranchCode] = @pBranchCode, [EmployeeCode] = @pEmployeeCode, [UserProfileId] = @pUserProfileId, [Password] = @pPassword, [Biometric] = @pBiometric, [Email] = @pEmail, [ForgotPassword] = @pForgotPassword, [ForgotPasswordToken] = @pForgotPasswordToken, [MustChangePassword] = @pMustChangePassword, [LastPasswordChange] = @pLastPasswordChange, [PreviousPassword1] = @pPreviousPassword1, [PreviousPassword2] = @pPreviousPassword2, [PreviousPassword3] = @pPreviousPassword3, [Suspended] = @pSuspended, [Active] = @pActive, [IsLoggedOut] = @pIsLoggedOut, [CurrentFailedLoginAttempt] = @pCurrentFailedLoginAttempt, [LastLogin] = @pLastLogin, [CB] = @pCB, [CO] = @pCO, [MB] = @pMB, [MO] = @pMO WHERE [UserId] = @pkUserId; SELECT [UserId], [UserFullName], [BranchCode], [EmployeeCode], [UserProfileId], [Password], [Biometric], [Email], [ForgotPassword], [ForgotPasswordToken], [MustChangePassword], [LastPasswordChange], [PreviousPassword1], [PreviousPassword2], [PreviousPassword3], [Suspended], [Active], [IsLoggedOut], [CurrentFailedLoginAttempt], [LastLogin], [CB], [CO], [MB], [MO] FROM [Security_WebUser] WHERE [UserId] = @ppkUserId;"
     Private FSecurity_WebUserUF As String = "SELECT [UserId], [UserFullName], [BranchCode], [EmployeeCode], [UserProfileId], [Password], [Biometric], [Email], [ForgotPassword], [ForgotPasswordToken], [MustChangePassword], [LastPasswordChange], [PreviousPassword1], [PreviousPassword2], [PreviousPassword3], [Suspended], [Active], [IsLoggedOut], [CurrentFailedLoginAttempt], [LastLogin], [CB], [CO], [MB], [MO] FROM [Security_WebUser] WHERE {0}; UPDATE [Security_WebUser] SET {1} WHERE {0};"
 #End Region
 
@@ -598,6 +598,7 @@ Public Class Security_WebUser
             Rows.Clear()
 
             While Dr.Read
+                RES.IsHasResult = True
                 UpdateRow.UserId = CType(Dr(0), String)
                 UpdateRow.UserFullName = CType(Dr(1), String)
                 UpdateRow.BranchCode = IIf(Dr.IsDBNull(2), Nothing, Dr(2))
@@ -631,7 +632,7 @@ Public Class Security_WebUser
             Dr.Close()
             Dr = Nothing
 
-            RES.Result = RESULTTYPE.SUCCESS
+            RES.Result = If(RES.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
 
         Catch ex As Exception
             RES.MessageException = ex.Message

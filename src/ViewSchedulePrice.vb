@@ -551,6 +551,7 @@ Public Class ViewSchedulePrice
             End If
             Rows.Clear()
             While Dr.Read
+                Result.IsHasResult = True
                 UpdateRow.KodePerjalanan = Dr(0)
                 UpdateRow.TipeBangku = IIf(Dr.IsDBNull(1), Nothing, Dr(1))
                 UpdateRow.KodeRute = Dr(2)
@@ -565,7 +566,7 @@ Public Class ViewSchedulePrice
             End While
             Dr.Close()
             Dr = Nothing
-            Result.Result = RESULTTYPE.SUCCESS
+            Result.Result = If(Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch ex As Exception
             Result.MessageException = ex.Message
             Result.Result = RESULTTYPE.FAILED

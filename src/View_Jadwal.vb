@@ -855,6 +855,7 @@ Public Class View_Jadwal
 
             Rows.Clear()
             Do While _SqlDR.Read
+                _Result.IsHasResult = True
 
                 UpdateRow.KodePerjalanan = _SqlDR(0)
                 UpdateRow.KodeRute = _SqlDR(1)
@@ -895,7 +896,7 @@ Public Class View_Jadwal
 
             _SqlDR.Close()
             _SqlDR = Nothing
-            _Result.Result = RESULTTYPE.SUCCESS
+            _Result.Result = If(_Result.IsHasResult, RESULTTYPE.SUCCESS, RESULTTYPE.EMPTY)
         Catch ex As Exception
             _Result.MessageException = ex.Message
             _Result.Result = RESULTTYPE.FAILED
