@@ -9,17 +9,17 @@ Partial Public Class Service1
         'Periksa isi Header
         Dim ApiKey = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
         ' points lists every pickup and drop-off point on open, API-enabled schedules for the
-        ' caller's operator. transName and osName start empty and are read only after
+        ' caller's operator. RouteId and appId start empty and are read only after
         ' CheckAuthenticationPassed has been called with them.
-        Dim transName As String = ""
-        Dim osName As String = ""
+        Dim RouteId As String = ""
+        Dim appId As String = ""
 
         Dim StatusPoints_ As StatusPoints = New StatusPoints
         Dim LstPoints_ = New List(Of Points)
 
         ' When the key check fails, the response goes back with status, status_code and points all
         ' unset.
-        If CheckAuthenticationPassed(ApiKey, transName, osName) = True Then
+        If CheckAuthenticationPassed(ApiKey, RouteId, appId) = True Then
             StatusPoints_.status = "SUCCESS"
             StatusPoints_.status_code = "0"
 
@@ -28,16 +28,16 @@ Partial Public Class Service1
             Dim Another As String = ""
 
             'Query Jadwal
-            If osName = "Red Bus" Then
+            If appId = "Red Bus" Then
                 ' This limits the pickup and destination subqueries to routes assigned to this
                 ' agent code. The same code is passed to GETLEFTSEATNEW in search.
                 Another = " AND KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
             End If
 
 
-            ' transName picks the trip code prefix: GM trips start with BS, JR trips start with
+            ' RouteId picks the trip code prefix: GM trips start with BS, JR trips start with
             ' BJR, and GM-JR takes both.
-            If transName = "GM" Then
+            If RouteId = "GM" Then
                 ' Pickup points are gathered in Tbl first. A destination point is added only if
                 ' its name is not already in Tbl, so a place that is both appears once, with its
                 ' pickup address.
@@ -46,7 +46,7 @@ Partial Public Class Service1
                           "UNION SELECT KodeKota, DestinationPoint PointName, Region, AlamatDestinationPoint Address " + _
                           "FROM Administration_DestinationPoint D INNER JOIN Administration_City C ON C.NamaKota=D.DestinationPoint " + _
                           "WHERE KodeDestinasi IN (SELECT KodeDestinasi FROM Administration_RuteLayanan_Destination WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & Another & ") AND DestinationPoint NOT IN (SELECT PointName FROM Tbl)"
-            ElseIf transName = "JR" Then
+            ElseIf RouteId = "JR" Then
                 ' JR rows come from the route's origin and destination cities with an empty
                 ' Address, de-duplicated by KodeKota.
                 Script_ = "With Tbl As ( SELECT KodeKota, NamaKota PointName, Region, '' Address FROM Administration_RuteLayanan P INNER JOIN Administration_City C ON C.KodeKota=P.Origin WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BJR%')) " + _
@@ -55,7 +55,7 @@ Partial Public Class Service1
                           "FROM Administration_RuteLayanan D INNER JOIN Administration_City C ON C.KodeKota=D.Destination " + _
                           "WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BJR%') AND KodeKota NOT IN (SELECT KodeKota FROM Tbl)"
 
-            ElseIf transName = "GM-JR" Then
+            ElseIf RouteId = "GM-JR" Then
 
                 ' The GM and JR lists are de-duplicated separately: by name against Tbl, and by
                 ' KodeKota against TblJR. Across the two lists, UNION drops only rows equal in
@@ -80,18 +80,18 @@ Partial Public Class Service1
                     Points_.name = SqlRunner_.RunnerDataSet.Tables(0).Rows(i)("PointName")
                     Points_.city = SqlRunner_.RunnerDataSet.Tables(0).Rows(i)("Region")
                     'Exclude PickupAddress for Redbus
-                    If Not osName Like "Red*" Then
+                    If Not appId Like "Red*" Then
                         Points_.address = SqlRunner_.RunnerDataSet.Tables(0).Rows(i)("Address")
                     End If
                     LstPoints_.Add(Points_)
                 Next
 
                 ' An empty result still sends an empty points list, marked FAILED. Partners whose
-                ' osName starts with Red or Tux get 404 instead of 1.
+                ' appId starts with Red or Tux get 404 instead of 1.
                 If SqlRunner_.RunnerDataSet.Tables(0).Rows.Count < 1 Then
                     StatusPoints_.status = "FAILED"
                     StatusPoints_.status_code = "1"
-                    If osName Like "Red*" Or osName Like "Tux*" Then StatusPoints_.status_code = "404"
+                    If appId Like "Red*" Or appId Like "Tux*" Then StatusPoints_.status_code = "404"
                 End If
 
                 ' points is set even when the list is empty, but only when the query succeeded.
@@ -108,13 +108,13 @@ Partial Public Class Service1
         ' tripcode lists each distinct tripcode on open, API-enabled schedules, with its seat
         ' capacity and its start and end point.
         Dim ApiKey = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
-        Dim transName As String = ""
-        Dim osName As String = ""
+        Dim RouteId As String = ""
+        Dim appId As String = ""
 
         Dim StatusTripCode_ As StatusTripCode = New StatusTripCode
         Dim LstTripCodes_ = New List(Of TripCodes)
 
-        If CheckAuthenticationPassed(ApiKey, transName, osName) = True Then
+        If CheckAuthenticationPassed(ApiKey, RouteId, appId) = True Then
             StatusTripCode_.status = "SUCCESS"
             StatusTripCode_.status_code = "0"
 
@@ -122,7 +122,7 @@ Partial Public Class Service1
 
             'Query Tripcode
             Dim Another As String = ""
-            If osName = "Red Bus" Then
+            If appId = "Red Bus" Then
                 Another = " AND J.KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
                 ' This branch joins every pickup and drop-off point of the route, so one tripcode
                 ' can appear once per pickup and drop-off pair. Here Origin and Destination hold
@@ -139,7 +139,7 @@ Partial Public Class Service1
                         " INNER JOIN Administration_City PPC ON PPC.NamaKota=PP.PickupPoint" +
                         " INNER JOIN Administration_City DPC ON DPC.NamaKota=DP.DestinationPoint" +
                         " WHERE J.OpenAPI='Yes' AND J.Status='Open'" & Another &
-                        IIf(transName = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(transName = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
+                        IIf(RouteId = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(RouteId = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
             Else
                 ' RIGHT(KodeTipeBus,2) takes the capacity from the last two characters of the bus
                 ' type code, in both queries; "EXE-20" gives "20". In this query Origin and
@@ -150,7 +150,7 @@ Partial Public Class Service1
                         " INNER JOIN Administration_City O ON O.KodeKota=R.Origin" +
                         " INNER JOIN Administration_City D ON D.KodeKota=R.Destination" +
                         " WHERE J.OpenAPI='Yes' AND J.Status='Open'" &
-                        IIf(transName = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(transName = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
+                        IIf(RouteId = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(RouteId = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
             End If
             Dim SqlRunner_ = New SqlRunnerEngine(ConnectionString)
             If SqlRunner_.SelectScript(Query).Result = RESULTTYPE.SUCCESS Then
@@ -175,7 +175,7 @@ Partial Public Class Service1
                 If SqlRunner_.RunnerDataSet.Tables(0).Rows.Count < 1 Then
                     StatusTripCode_.status = "FAILED"
                     StatusTripCode_.status_code = "1"
-                    If osName Like "Red*" Or osName Like "Tux*" Then StatusTripCode_.status_code = "404"
+                    If appId Like "Red*" Or appId Like "Tux*" Then StatusTripCode_.status_code = "404"
                 End If
 
                 StatusTripCode_.tripcodes = LstTripCodes_
@@ -191,13 +191,13 @@ Partial Public Class Service1
         ' search returns the departures on one date between a pickup and a drop-off point, with
         ' remaining seats and the seat list and price for each class.
         Dim ApiKey = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
-        Dim transName As String = ""
-        Dim osName As String = ""
+        Dim RouteId As String = ""
+        Dim appId As String = ""
 
         Dim StatusSearch_ As StatusSearch = New StatusSearch
         Dim LstInv_ = New List(Of Inventories)
 
-        If CheckAuthenticationPassed(ApiKey, transName, osName) = True Then
+        If CheckAuthenticationPassed(ApiKey, RouteId, appId) = True Then
             StatusSearch_.status = "SUCCESS"
             StatusSearch_.status_code = "0"
 
@@ -205,16 +205,13 @@ Partial Public Class Service1
 
             ' Partners not listed here keep an empty KodeAgen, which is still passed to
             ' GETLEFTSEATNEW.
-            If osName = "Traveloka" Then
+            If appId = "Traveloka" Then
                 KodeAgen = "TRA0000"
-            ElseIf osName = "Red Bus" Then
+            ElseIf appId = "Red Bus" Then
                 KodeAgen = "RDB0000"
-            ElseIf osName = "Tux" Then
+            ElseIf appId = "Tux" Then
                 KodeAgen = "TUX0000"
             End If
-
-            'Kendalikan Query Search ke Process_Jadwal --> Cloned View Dari ViewJadwal
-            Dim ProcessJadwal_ = New Process_Jadwal(ConnectionString)
 
             'Kendali Query Harga
             Dim ProcessPrices_ = New ViewSchedulePrice(ConnectionString)
@@ -222,13 +219,13 @@ Partial Public Class Service1
             Dim sqlRunner As SqlRunnerEngine = New SqlRunnerEngine(ConnectionString)
             Dim Query As String = ""
             Dim Another As String = ""
-            If osName = "Red Bus" Then
+            If appId = "Red Bus" Then
                 Another = "AND KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
             End If
-            If transName = "GM" Then
+            If RouteId = "GM" Then
                 'Jadwal --> Select Cache Data dari ViewJadwal
                 Query = String.Format("SELECT TanggalBerangkat, WaktuBerangkat, TanggalSampai, WaktuSampai, KapasitasPenumpang, dbo.GETLEFTSEATNEW(KodePerjalanan,'" & KodeAgen & "') SisaBangku, KodeTipeBus, Harga, Tripcode, KodePerjalanan, KodePickup, KodeDestinasi FROM ViewJadwal WHERE TanggalBerangkat='{0}' AND Pickup='{1}' AND Destinasi='{2}' AND KodePerjalanan LIKE 'BS%' {3}", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"), Another)
-            ElseIf transName = "JR" Then
+            ElseIf RouteId = "JR" Then
                 ' JR arrival is departure plus two hours, so 08:30 gives 10:30. The price is Harga
                 ' minus PotonganHarga with nulls taken as 0, so 150000 - 20000 = 130000. Only
                 ' departures later than GETDATE() are returned, and remaining seats come from
@@ -240,7 +237,7 @@ Partial Public Class Service1
                         "INNER JOIN Administration_City DC ON DC.KodeKota=R.Destination " +
                         "INNER JOIN Administration_City PC ON PC.KodeKota=R.Origin " +
                         "WHERE FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd')='{0}' AND PC.KodeKota='{1}' AND DC.KodeKota='{2}' AND JD.OpenAPI='Yes' AND JD.Status='Open' AND JD.KodePerjalanan LIKE 'BJR%' AND JD.WaktuKeberangkatan > GETDATE()", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"))
-            ElseIf transName = "GM-JR" Then
+            ElseIf RouteId = "GM-JR" Then
                 ' The space before {3} keeps the BS condition apart from the UNION appended next
                 ' when Another is empty. Another is applied only to this BS half, so the agent
                 ' route filter never limits BJR trips.
@@ -258,7 +255,7 @@ Partial Public Class Service1
             End If
 
 
-            If sqlRunner.SelectScript(String.Format(Query)).Result = RESULTTYPE.SUCCESS Then
+            If sqlRunner.SelectScript(Query).Result = RESULTTYPE.SUCCESS Then
                 For i = 0 To sqlRunner.RunnerDataSet.Tables(0).Rows.Count - 1
                     Dim KodePickup = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("KodePickup")
                     Dim KodeDestinasi = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("KodeDestinasi")
@@ -283,7 +280,7 @@ Partial Public Class Service1
                     Inven.tripcode = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("Tripcode")
 
                     'Exclude VesselID for Redbus
-                    If Not osName Like "Red*" Then Inven.vessel_id = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("KodeTipeBus")
+                    If Not appId Like "Red*" Then Inven.vessel_id = sqlRunner.RunnerDataSet.Tables(0).Rows(i)("KodeTipeBus")
 
                     'Eksekusi Query Harga dan Kursi untuk Masing-masing Service
 
@@ -531,8 +528,8 @@ Partial Public Class Service1
                 ' code; every other partner keeps the "0" set after authentication.
                 If sqlRunner.RunnerDataSet.Tables(0).Rows.Count < 1 Then
                     StatusSearch_.status = "FAILED"
-                    If osName = "Traveloka" Then StatusSearch_.status_code = "1001"
-                    If osName Like "Red*" Or osName Like "Tux*" Then StatusSearch_.status_code = "404"
+                    If appId = "Traveloka" Then StatusSearch_.status_code = "1001"
+                    If appId Like "Red*" Or appId Like "Tux*" Then StatusSearch_.status_code = "404"
                 End If
 
                 StatusSearch_.inventories = LstInv_
