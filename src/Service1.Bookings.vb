@@ -11,14 +11,13 @@ Partial Public Class Service1
 
     Public Function booking(input_ As BookingParam) As StatusBooking Implements IFenleRenService.booking
         Dim apiKey As String = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
-        Dim errMessage As String = ""
+        Dim routeId As String = ""
         Dim appId As String = ""
         Dim rsp As New StatusBooking
         Dim bookingDetail As BookingDetail = New BookingDetail()
-        Dim paging As List(Of PassengersOrder) = New List(Of PassengersOrder)
-        Dim _prefix As String = ""
+        Dim KodeAgen As String = ""
 
-        If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
+        If CheckAuthenticationPassed(apiKey, routeId, appId) = True Then
             Dim admRute As New Administration_RuteLayanan(Common.ConnectionString)
             Dim admPickup As New Administration_PickupPoint(Common.ConnectionString)
             Dim admDestination As New Administration_DestinationPoint(Common.ConnectionString)
@@ -34,9 +33,8 @@ Partial Public Class Service1
             Dim KodeTipeBus As String = ""
             Dim maxSeatNumber As Integer = 0
             Dim currentSeatLeft As Integer = 0
-            Dim provider_booking_id As String = ""
+            Dim prefix_bookingid As String = ""
             Dim prefix_ticketid As String = ""
-            Dim value_ticket As String = ""
             Dim total_price As Double = 0
             Dim selling_price As Double = 0
             Dim expiration_time As Integer = 0
@@ -88,14 +86,14 @@ Partial Public Class Service1
                     KodeDestinasi = admDestination.Row.KodeDestinasi
                 End If
                 prefix_ticketid = "KT"
-                provider_booking_id = "BO"
+                prefix_bookingid = "BO"
 
             ElseIf tripCode Like "BJR*" Then
                 KodePickup = input_.pickup_point
                 KodeDestinasi = input_.dropoff_point
 
                 prefix_ticketid = "KTJR"
-                provider_booking_id = "BOJR"
+                prefix_bookingid = "BOJR"
 
             End If
 
@@ -119,17 +117,17 @@ Partial Public Class Service1
             rsp.status_code = "0"
 
             If appId = "Traveloka" Then
-                _prefix = "TRA0000"
+                KodeAgen = "TRA0000"
                 If secConfig.GetDataByKey("TravelokaExpirationBookingTime").IsHasResult Then
                     expiration_time = secConfig.Row.ConfigValue
                 End If
             ElseIf appId = "Red Bus" Then
-                _prefix = "RDB0000"
+                KodeAgen = "RDB0000"
                 If secConfig.GetDataByKey("RedBusExpirationBookingTime").IsHasResult Then
                     expiration_time = secConfig.Row.ConfigValue
                 End If
             ElseIf appId = "Tux" Then
-                _prefix = "TUX0000"
+                KodeAgen = "TUX0000"
                 If secConfig.GetDataByKey("TuxExpirationBookingTime").IsHasResult Then
                     expiration_time = secConfig.Row.ConfigValue
                 End If
@@ -178,7 +176,7 @@ Partial Public Class Service1
             Dim ticketid As String = ""
             Dim bookingid As String = ""
             Dim prefixTiket As String = prefix_ticketid & Date.Now.ToString("yyMM")
-            Dim prefixBookingid As String = provider_booking_id & Date.Now.ToString("yyMM")
+            Dim prefixBookingid As String = prefix_bookingid & Date.Now.ToString("yyMM")
 
             If prosTiket.GetDataFilterTopN(String.Format("[BookingId] LIKE '{0}%' ORDER BY [BookingId] DESC", prefixBookingid), 1).IsHasResult Then
                 If tripCode Like "BS*" Then
@@ -192,18 +190,18 @@ Partial Public Class Service1
 
             bookingid += Now.ToString("ssfff")
 
-            Dim listPrice As List(Of PassengersOrder) = New List(Of PassengersOrder)()
+            Dim passengerOrders As List(Of PassengersOrder) = New List(Of PassengersOrder)()
 
             For Each value In input_.passengers
                 selling_price = 0
                 If KodeTipeBus = "EDD-36" Or KodeTipeBus = "EXE-20" Or KodeTipeBus = "ESC-26" Then
                     Dim tipeBangku As String = ""
                     If KodeTipeBus = "EDD-36" Then
-                        Dim heldSeatNumber As New Helper_NoBangkuBus(Common.ConnectionString)
-                        If heldSeatNumber.GetDataFilter(String.Format("KodeTipeBus='{0}' And NoBangku='{1}'", KodeTipeBus, EscapeSqlText(value.seat_number))).IsHasResult Then
-                            If heldSeatNumber.Row.NoUrut >= 5 And heldSeatNumber.Row.NoUrut <= 32 Then
+                        Dim seatNumbers As New Helper_NoBangkuBus(Common.ConnectionString)
+                        If seatNumbers.GetDataFilter(String.Format("KodeTipeBus='{0}' And NoBangku='{1}'", KodeTipeBus, EscapeSqlText(value.seat_number))).IsHasResult Then
+                            If seatNumbers.Row.NoUrut >= 5 And seatNumbers.Row.NoUrut <= 32 Then
                                 tipeBangku = "REGULER"
-                            ElseIf (heldSeatNumber.Row.NoUrut >= 1 And heldSeatNumber.Row.NoUrut <= 4) Or heldSeatNumber.Row.NoUrut = 33 Or heldSeatNumber.Row.NoUrut = 34 Then
+                            ElseIf (seatNumbers.Row.NoUrut >= 1 And seatNumbers.Row.NoUrut <= 4) Or seatNumbers.Row.NoUrut = 33 Or seatNumbers.Row.NoUrut = 34 Then
                                 tipeBangku = "EXECUTIVE"
                             Else
                                 tipeBangku = "SLEEPER"
@@ -218,9 +216,9 @@ Partial Public Class Service1
                     Else
                         tipeBangku = "SLEEPER"
                     End If
-                    Dim prosPriceRow = New ViewSchedulePrice(Common.ConnectionString)
-                    If prosPriceRow.GetDataFilter(String.Format("KodePerjalanan='{0}' and TipeBangku='{1}' And KodePickup='{2}' And KodeDestinasi='{3}' and KodeTipeBus='{4}'", tripCode, tipeBangku, EscapeSqlText(KodePickup), EscapeSqlText(KodeDestinasi), KodeTipeBus)).IsHasResult = True Then
-                        selling_price = prosPriceRow.Row.Harga
+                    Dim schedulePrice = New ViewSchedulePrice(Common.ConnectionString)
+                    If schedulePrice.GetDataFilter(String.Format("KodePerjalanan='{0}' and TipeBangku='{1}' And KodePickup='{2}' And KodeDestinasi='{3}' and KodeTipeBus='{4}'", tripCode, tipeBangku, EscapeSqlText(KodePickup), EscapeSqlText(KodeDestinasi), KodeTipeBus)).IsHasResult = True Then
+                        selling_price = schedulePrice.Row.Harga
                     End If
                 Else
                     Dim res = sqlPrice.SelectScript($"SELECT dbo.GETPRICEAPI('{tripCode}', '{EscapeSqlText(input_.pickup_point)}', '{EscapeSqlText(input_.dropoff_point)}') Harga")
@@ -243,8 +241,8 @@ Partial Public Class Service1
 
                 ticketid += Right(tripCode, 4) & Asc(prefixBangku).ToString & value.seat_number
 
-                If prosTiket.Insert(ticketid, tripCode, prefixBangku & value.seat_number, value.name, input_.booking_contact.phone, selling_price, "No", Nothing, Nothing, KodePickup, KodeDestinasi, _prefix, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "No", _prefix, Now, Nothing, Nothing, bookingid, "BOOKED", value.id_number, value.id_type).Result <> RESULTTYPE.SUCCESS Then
-                    For Each booked In listPrice
+                If prosTiket.Insert(ticketid, tripCode, prefixBangku & value.seat_number, value.name, input_.booking_contact.phone, selling_price, "No", Nothing, Nothing, KodePickup, KodeDestinasi, KodeAgen, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "No", KodeAgen, Now, Nothing, Nothing, bookingid, "BOOKED", value.id_number, value.id_type).Result <> RESULTTYPE.SUCCESS Then
+                    For Each booked In passengerOrders
                         prosTiket.DeleteByKey(tripCode, prefixBangku & booked.seat_number)
                     Next
                     rsp.status = "FAILED"
@@ -262,11 +260,9 @@ Partial Public Class Service1
                 passngOrder.name = value.name
                 passngOrder.seat_number = value.seat_number
                 passngOrder.selling_price = CInt(selling_price)
-                listPrice.Add(passngOrder)
+                passengerOrders.Add(passngOrder)
 
             Next
-
-            paging = listPrice
 
             rsp.booking_detail = bookingDetail
             rsp.booking_detail.booking_id = bookingid
@@ -278,7 +274,7 @@ Partial Public Class Service1
             End If
 
             rsp.booking_detail.total_price = total_price
-            rsp.booking_detail.passengers = paging
+            rsp.booking_detail.passengers = passengerOrders
 
         End If
 
@@ -287,11 +283,11 @@ Partial Public Class Service1
 
     Public Function cancelbooking(input_ As TicketParam) As StatusTicket Implements IFenleRenService.cancelbooking
         Dim apiKey As String = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
-        Dim errMessage As String = ""
+        Dim routeId As String = ""
         Dim appId As String = ""
         Dim rsp As New StatusTicket
 
-        If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
+        If CheckAuthenticationPassed(apiKey, routeId, appId) = True Then
             Dim prosTiket As New Process_Tiket(Common.ConnectionString)
             Dim UpdateTiket As New Process_Tiket(Common.ConnectionString)
             Dim prosTiketRow As Process_TiketRow
@@ -343,12 +339,12 @@ Partial Public Class Service1
 
     Public Function issuebooking(input_ As TicketParam) As StatusIssued Implements IFenleRenService.issuebooking
         Dim apiKey As String = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
-        Dim errMessage As String = ""
+        Dim routeId As String = ""
         Dim appId As String = ""
         Dim rsp As New StatusIssued
-        Dim paging As List(Of PassengersTicket) = New List(Of PassengersTicket)
+        Dim passengers As List(Of PassengersTicket) = New List(Of PassengersTicket)
 
-        If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
+        If CheckAuthenticationPassed(apiKey, routeId, appId) = True Then
             Dim prosTiket As New Process_Tiket(Common.ConnectionString)
             Dim UpdateTiket As New Process_Tiket(Common.ConnectionString)
             Dim prosTiketRow As Process_TiketRow
@@ -361,7 +357,7 @@ Partial Public Class Service1
                         rsp.status = "FAILED"
                         rsp.status_code = "500"
                         rsp.booking_id = input_.booking_id
-                        rsp.passengers = paging
+                        rsp.passengers = passengers
                         Return rsp
                     End If
                     rsp.status = "SUCCESS"
@@ -373,9 +369,9 @@ Partial Public Class Service1
                         passngOrder.name = prosTiketRow.NamaPenumpang
                         passngOrder.seat_number = Mid(prosTiketRow.NomorBangku, 2)
                         passngOrder.ticket_id = prosTiketRow.KodeTiket
-                        paging.Add(passngOrder)
+                        passengers.Add(passngOrder)
                     Next
-                    rsp.passengers = paging
+                    rsp.passengers = passengers
                 ElseIf prosTiket.Row.BookingStatus = "CANCELLED" Then
                     rsp.status = "FAILED"
                     If appId = "Traveloka" Then
@@ -385,7 +381,7 @@ Partial Public Class Service1
                     End If
                     rsp.result = "ALREADY_CANCELLED"
                     rsp.booking_id = input_.booking_id
-                    rsp.passengers = paging
+                    rsp.passengers = passengers
                 ElseIf prosTiket.Row.BookingStatus = "ISSUED" Then
                     rsp.status = "FAILED"
                     If appId = "Traveloka" Then
@@ -395,7 +391,7 @@ Partial Public Class Service1
                     End If
                     rsp.result = "ALREADY_ISSUED"
                     rsp.booking_id = input_.booking_id
-                    rsp.passengers = paging
+                    rsp.passengers = passengers
                 End If
             Else
                 rsp.status = "FAILED"
@@ -406,7 +402,7 @@ Partial Public Class Service1
                 End If
                 rsp.result = "NOT_FOUND"
                 rsp.booking_id = input_.booking_id
-                rsp.passengers = paging
+                rsp.passengers = passengers
             End If
 
         End If
@@ -415,13 +411,12 @@ Partial Public Class Service1
 
     Public Function checkbooking(input_ As TicketParam) As StatusTicket Implements IFenleRenService.checkbooking
         Dim apiKey As String = WebOperationContext.Current.IncomingRequest.Headers.Get("X-API-Key")
-        Dim errMessage As String = ""
+        Dim routeId As String = ""
         Dim appId As String = ""
         Dim rsp As New StatusTicket
 
-        If CheckAuthenticationPassed(apiKey, errMessage, appId) = True Then
+        If CheckAuthenticationPassed(apiKey, routeId, appId) = True Then
             Dim prosTiket As New Process_Tiket(Common.ConnectionString)
-            Dim UpdateTiket As New Process_Tiket(Common.ConnectionString)
 
             Dim criteria As String = String.Format("BookingId='{0}'", EscapeSqlText(input_.booking_id))
 
