@@ -222,44 +222,44 @@ Partial Public Class Service1
     ''' </summary>
     Public Function GetKodeBangkuBus(KodeTipeBus As String) As String
 
-        Dim ListKomisi As String = CommonCode._StringKosong
+        Dim Result As String = CommonCode._StringKosong
 
         Dim KodeBangku As New Helper_KodeBangkuBus(Common.ConnectionString)
         If KodeBangku.GetDataByKey(KodeTipeBus).IsHasResult Then
-            ListKomisi = KodeBangku.Row.KodeBangku
+            Result = KodeBangku.Row.KodeBangku
         End If
 
-        Return ListKomisi
+        Return Result
 
     End Function
 
     ''' <summary>
-    ''' With cont True it maps a seat's NoUrut to its NoBangku, and with cont False it maps a
-    ''' NoBangku to its NoUrut. Both lookups are within one bus type. CommonCode._StringKosong is
+    ''' With IdSeatIsNoUrut True it maps a seat's NoUrut to its NoBangku, and with IdSeatIsNoUrut
+    ''' False it maps a NoBangku to its NoUrut. Both lookups are within one bus type. CommonCode._StringKosong is
     ''' returned when nothing matches.
     ''' </summary>
-    Public Function GetNoBangkuBus(KodeTipeBus As String, IdSeat As String, cont As Boolean) As String
+    Public Function GetNoBangkuBus(KodeTipeBus As String, IdSeat As String, IdSeatIsNoUrut As Boolean) As String
 
-        Dim ListKomisi As String = CommonCode._StringKosong
-        Dim BankuBus As New Helper_NoBangkuBus(Common.ConnectionString)
+        Dim Result As String = CommonCode._StringKosong
+        Dim BangkuBus As New Helper_NoBangkuBus(Common.ConnectionString)
 
         Dim filterBangku As String = ""
 
-        If cont Then
+        If IdSeatIsNoUrut Then
             filterBangku = $"NoUrut='{SqlEscape(IdSeat)}'"
         Else
             filterBangku = $"NoBangku='{SqlEscape(IdSeat)}'"
         End If
-        If BankuBus.GetDataFilter($"KodeTipeBus='{SqlEscape(KodeTipeBus)}' And {filterBangku}").IsHasResult Then
-            If cont Then
-                ListKomisi = BankuBus.Row.NoBangku
+        If BangkuBus.GetDataFilter($"KodeTipeBus='{SqlEscape(KodeTipeBus)}' And {filterBangku}").IsHasResult Then
+            If IdSeatIsNoUrut Then
+                Result = BangkuBus.Row.NoBangku
             Else
-                ListKomisi = BankuBus.Row.NoUrut
+                Result = BangkuBus.Row.NoUrut
             End If
 
         End If
 
-        Return ListKomisi
+        Return Result
 
     End Function
 
@@ -421,7 +421,7 @@ Partial Public Class Service1
                     Dim KodeAgen As String = Tiket.Row.KodeAgen
                     Dim KodeRefund As String = ""
                     'Insert ke Tabel Refund
-                    Dim BaseKodeRefund As String = $"{"RF"}{DateTime.Now.ToString("yyMM")}"
+                    Dim BaseKodeRefund As String = $"RF{DateTime.Now.ToString("yyMM")}"
 
                     If Refund.GetDataFilterTopN($"[KodeRefund] LIKE '{BaseKodeRefund}%' ORDER BY [KodeRefund] DESC", 1).IsHasResult Then
                         KodeRefund = BaseKodeRefund + (CInt(Right(Refund.Row.KodeRefund, 4)) + 1).ToString.PadLeft(4, "0"c)
@@ -447,9 +447,9 @@ Partial Public Class Service1
                                                               Nothing,
                                                               Nothing)
 
-                    ' A Result of 0 is treated as success. The refund row is written before the
-                    ' ticket update. A failed update returns 500 and leaves that row in place.
-                    If exeRefund.Result = 0 Then
+                    ' The refund row is written before the ticket update. A failed update returns
+                    ' 500 and leaves that row in place.
+                    If exeRefund.Result = RESULTTYPE.SUCCESS Then
                         Dim Ticket As New Process_Tiket(Common.ConnectionString)
                         Dim UpdateTicket As ExecutionResult = Nothing
                         ' Setting BookingStatus to CANCELLED makes a repeat request miss the
@@ -459,33 +459,31 @@ Partial Public Class Service1
                         UpdateTicket = Ticket.UpdateFilter($"BookingId='{BookingIdV}' AND KodeTiket='{KodeTiketV}'",
                             $"Refund='{EYesNo.Yes}',MB='RDB0000',MO='{Now.ToString("yyyy-MM-dd HH:mm:ss")}',BookingStatus='CANCELLED', NomorBangku = '{KodeTiketV}'")
 
-                        If UpdateTicket.Result = 0 Then
+                        If UpdateTicket.Result = RESULTTYPE.SUCCESS Then
 
-                            Dim listDipass As New List(Of DipassPenumpang)
-                            Dim penumpang1 As New DipassPenumpang
+                            Dim penumpang As New DipassPenumpang
 
 
-                            penumpang1.Pnr = KodeTiketV
-                            penumpang1.Nama = NamaPenumpang
-                            penumpang1.Nik = IdentityNo
+                            penumpang.Pnr = KodeTiketV
+                            penumpang.Nama = NamaPenumpang
+                            penumpang.Nik = IdentityNo
                             ' Gender and age are sent as fixed values and are not read from the
                             ' ticket.
-                            penumpang1.Jekel = "-"
-                            penumpang1.Phone = NoHP
-                            penumpang1.Umur = "0"
-                            penumpang1.KotaAsal = KotaAsal
-                            penumpang1.KotaTiba = KotaTiba
-                            penumpang1.WaktuAsal = TanggalKeberangkatan
-                            penumpang1.Jam = WaktuKeberangkatanString
-                            penumpang1.Kursi = NomorBangku
-                            listDipass.Add(penumpang1)
+                            penumpang.Jekel = "-"
+                            penumpang.Phone = NoHP
+                            penumpang.Umur = "0"
+                            penumpang.KotaAsal = KotaAsal
+                            penumpang.KotaTiba = KotaTiba
+                            penumpang.WaktuAsal = TanggalKeberangkatan
+                            penumpang.Jam = WaktuKeberangkatanString
+                            penumpang.Kursi = NomorBangku
                             ' The gate system is called only when "Use DIPASS Gate" equals Yes.
                             ' Its errors are swallowed, so the cancellation still reports SUCCESS
                             ' after the database changes.
                             If Config.GetDataByKey("Use DIPASS Gate").IsHasResult AndAlso
         Config.Row.ConfigValue = EYesNo.Yes Then
                                 Try
-                                    DipassApi.PostDipassRefund(penumpang1.Pnr, penumpang1.Nik, penumpang1.Nama, penumpang1.Jekel, penumpang1.Phone, penumpang1.WaktuAsal, penumpang1.Jam, penumpang1.Kursi, penumpang1.KotaAsal, penumpang1.KotaTiba, penumpang1.Umur)
+                                    DipassApi.PostDipassRefund(penumpang.Pnr, penumpang.Nik, penumpang.Nama, penumpang.Jekel, penumpang.Phone, penumpang.WaktuAsal, penumpang.Jam, penumpang.Kursi, penumpang.KotaAsal, penumpang.KotaTiba, penumpang.Umur)
                                 Catch ex As Exception
                                 End Try
                             End If
