@@ -128,15 +128,15 @@ Public Class Process_Jadwal
 
     Public Function GetData() As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalSA
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalSA
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -144,7 +144,7 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 Dr = SqlTransObj.SqlCmd.ExecuteReader
@@ -166,8 +166,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -175,15 +175,15 @@ Public Class Process_Jadwal
 
     Public Function GetDataByKey(ByVal pKodePerjalanan As String) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalSK
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalSK
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -191,9 +191,9 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                MySQLCommand.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(0).Value = pKodePerjalanan
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Cmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
+                Cmd.Parameters(0).Value = pKodePerjalanan
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 SqlTransObj.SqlCmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
@@ -217,8 +217,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -226,15 +226,15 @@ Public Class Process_Jadwal
 
     Public Function GetDataFilter(ByVal Filter As String) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = String.Format(FProcess_JadwalSAF, Filter)
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = String.Format(FProcess_JadwalSAF, Filter)
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -242,7 +242,7 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 Dr = SqlTransObj.SqlCmd.ExecuteReader
@@ -264,8 +264,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -273,15 +273,15 @@ Public Class Process_Jadwal
 
     Public Function GetDataFilterTopN(ByVal Filter As String, ByVal NumberOfRows As Integer) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = String.Format(FProcess_JadwalSAFTOPN, Filter, NumberOfRows)
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = String.Format(FProcess_JadwalSAFTOPN, Filter, NumberOfRows)
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -289,7 +289,7 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 Dr = SqlTransObj.SqlCmd.ExecuteReader
@@ -311,8 +311,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -320,15 +320,15 @@ Public Class Process_Jadwal
 
     Public Function Insert(ByVal pKodePerjalanan As Object, ByVal pKodeRute As Object, ByVal pKodeBus As Object, ByVal pKodeDriver As Object, ByVal pKodeKenek As Object, ByVal pWaktuKeberangkatan As Object, ByVal pWaktuSampai As Object, ByVal pCatatan As Object, ByVal pKodeDriver2 As Object, ByVal pStatus As Object, ByVal pCB As Object, ByVal pCO As Object, ByVal pMB As Object, ByVal pMO As Object, ByVal pOpenAPI As Object, ByVal pKodeJadwalRute As Object, ByVal pTripcode As Object, ByVal pKodeRestoran As Object, ByVal pWaktuTibaRestoran As Object, ByVal pHarga As Object, ByVal pPotonganHarga As Object) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalI
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalI
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -336,49 +336,49 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                MySQLCommand.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(0).Value = IIf(pKodePerjalanan Is Nothing, DBNull.Value, pKodePerjalanan)
-                MySQLCommand.Parameters.Add("@pKodeRute", SqlDbType.VarChar)
-                MySQLCommand.Parameters(1).Value = IIf(pKodeRute Is Nothing, DBNull.Value, pKodeRute)
-                MySQLCommand.Parameters.Add("@pKodeBus", SqlDbType.VarChar)
-                MySQLCommand.Parameters(2).Value = IIf(pKodeBus Is Nothing, DBNull.Value, pKodeBus)
-                MySQLCommand.Parameters.Add("@pKodeDriver", SqlDbType.VarChar)
-                MySQLCommand.Parameters(3).Value = IIf(pKodeDriver Is Nothing, DBNull.Value, pKodeDriver)
-                MySQLCommand.Parameters.Add("@pKodeKenek", SqlDbType.VarChar)
-                MySQLCommand.Parameters(4).Value = IIf(pKodeKenek Is Nothing, DBNull.Value, pKodeKenek)
-                MySQLCommand.Parameters.Add("@pWaktuKeberangkatan", SqlDbType.DateTime)
-                MySQLCommand.Parameters(5).Value = IIf(pWaktuKeberangkatan Is Nothing, DBNull.Value, pWaktuKeberangkatan)
-                MySQLCommand.Parameters.Add("@pWaktuSampai", SqlDbType.DateTime)
-                MySQLCommand.Parameters(6).Value = IIf(pWaktuSampai Is Nothing, DBNull.Value, pWaktuSampai)
-                MySQLCommand.Parameters.Add("@pCatatan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(7).Value = IIf(pCatatan Is Nothing, DBNull.Value, pCatatan)
-                MySQLCommand.Parameters.Add("@pKodeDriver2", SqlDbType.VarChar)
-                MySQLCommand.Parameters(8).Value = IIf(pKodeDriver2 Is Nothing, DBNull.Value, pKodeDriver2)
-                MySQLCommand.Parameters.Add("@pStatus", SqlDbType.VarChar)
-                MySQLCommand.Parameters(9).Value = IIf(pStatus Is Nothing, DBNull.Value, pStatus)
-                MySQLCommand.Parameters.Add("@pCB", SqlDbType.VarChar)
-                MySQLCommand.Parameters(10).Value = IIf(pCB Is Nothing, DBNull.Value, pCB)
-                MySQLCommand.Parameters.Add("@pCO", SqlDbType.DateTime)
-                MySQLCommand.Parameters(11).Value = IIf(pCO Is Nothing, DBNull.Value, pCO)
-                MySQLCommand.Parameters.Add("@pMB", SqlDbType.VarChar)
-                MySQLCommand.Parameters(12).Value = IIf(pMB Is Nothing, DBNull.Value, pMB)
-                MySQLCommand.Parameters.Add("@pMO", SqlDbType.DateTime)
-                MySQLCommand.Parameters(13).Value = IIf(pMO Is Nothing, DBNull.Value, pMO)
-                MySQLCommand.Parameters.Add("@pOpenAPI", SqlDbType.VarChar)
-                MySQLCommand.Parameters(14).Value = IIf(pOpenAPI Is Nothing, DBNull.Value, pOpenAPI)
-                MySQLCommand.Parameters.Add("@pKodeJadwalRute", SqlDbType.VarChar)
-                MySQLCommand.Parameters(15).Value = IIf(pKodeJadwalRute Is Nothing, DBNull.Value, pKodeJadwalRute)
-                MySQLCommand.Parameters.Add("@pTripcode", SqlDbType.VarChar)
-                MySQLCommand.Parameters(16).Value = IIf(pTripcode Is Nothing, DBNull.Value, pTripcode)
-                MySQLCommand.Parameters.Add("@pKodeRestoran", SqlDbType.VarChar)
-                MySQLCommand.Parameters(17).Value = IIf(pKodeRestoran Is Nothing, DBNull.Value, pKodeRestoran)
-                MySQLCommand.Parameters.Add("@pWaktuTibaRestoran", SqlDbType.DateTime)
-                MySQLCommand.Parameters(18).Value = IIf(pWaktuTibaRestoran Is Nothing, DBNull.Value, pWaktuTibaRestoran)
-                MySQLCommand.Parameters.Add("@pHarga", SqlDbType.Decimal)
-                MySQLCommand.Parameters(19).Value = IIf(pHarga Is Nothing, DBNull.Value, pHarga)
-                MySQLCommand.Parameters.Add("@pPotonganHarga", SqlDbType.Decimal)
-                MySQLCommand.Parameters(20).Value = IIf(pPotonganHarga Is Nothing, DBNull.Value, pPotonganHarga)
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Cmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
+                Cmd.Parameters(0).Value = IIf(pKodePerjalanan Is Nothing, DBNull.Value, pKodePerjalanan)
+                Cmd.Parameters.Add("@pKodeRute", SqlDbType.VarChar)
+                Cmd.Parameters(1).Value = IIf(pKodeRute Is Nothing, DBNull.Value, pKodeRute)
+                Cmd.Parameters.Add("@pKodeBus", SqlDbType.VarChar)
+                Cmd.Parameters(2).Value = IIf(pKodeBus Is Nothing, DBNull.Value, pKodeBus)
+                Cmd.Parameters.Add("@pKodeDriver", SqlDbType.VarChar)
+                Cmd.Parameters(3).Value = IIf(pKodeDriver Is Nothing, DBNull.Value, pKodeDriver)
+                Cmd.Parameters.Add("@pKodeKenek", SqlDbType.VarChar)
+                Cmd.Parameters(4).Value = IIf(pKodeKenek Is Nothing, DBNull.Value, pKodeKenek)
+                Cmd.Parameters.Add("@pWaktuKeberangkatan", SqlDbType.DateTime)
+                Cmd.Parameters(5).Value = IIf(pWaktuKeberangkatan Is Nothing, DBNull.Value, pWaktuKeberangkatan)
+                Cmd.Parameters.Add("@pWaktuSampai", SqlDbType.DateTime)
+                Cmd.Parameters(6).Value = IIf(pWaktuSampai Is Nothing, DBNull.Value, pWaktuSampai)
+                Cmd.Parameters.Add("@pCatatan", SqlDbType.VarChar)
+                Cmd.Parameters(7).Value = IIf(pCatatan Is Nothing, DBNull.Value, pCatatan)
+                Cmd.Parameters.Add("@pKodeDriver2", SqlDbType.VarChar)
+                Cmd.Parameters(8).Value = IIf(pKodeDriver2 Is Nothing, DBNull.Value, pKodeDriver2)
+                Cmd.Parameters.Add("@pStatus", SqlDbType.VarChar)
+                Cmd.Parameters(9).Value = IIf(pStatus Is Nothing, DBNull.Value, pStatus)
+                Cmd.Parameters.Add("@pCB", SqlDbType.VarChar)
+                Cmd.Parameters(10).Value = IIf(pCB Is Nothing, DBNull.Value, pCB)
+                Cmd.Parameters.Add("@pCO", SqlDbType.DateTime)
+                Cmd.Parameters(11).Value = IIf(pCO Is Nothing, DBNull.Value, pCO)
+                Cmd.Parameters.Add("@pMB", SqlDbType.VarChar)
+                Cmd.Parameters(12).Value = IIf(pMB Is Nothing, DBNull.Value, pMB)
+                Cmd.Parameters.Add("@pMO", SqlDbType.DateTime)
+                Cmd.Parameters(13).Value = IIf(pMO Is Nothing, DBNull.Value, pMO)
+                Cmd.Parameters.Add("@pOpenAPI", SqlDbType.VarChar)
+                Cmd.Parameters(14).Value = IIf(pOpenAPI Is Nothing, DBNull.Value, pOpenAPI)
+                Cmd.Parameters.Add("@pKodeJadwalRute", SqlDbType.VarChar)
+                Cmd.Parameters(15).Value = IIf(pKodeJadwalRute Is Nothing, DBNull.Value, pKodeJadwalRute)
+                Cmd.Parameters.Add("@pTripcode", SqlDbType.VarChar)
+                Cmd.Parameters(16).Value = IIf(pTripcode Is Nothing, DBNull.Value, pTripcode)
+                Cmd.Parameters.Add("@pKodeRestoran", SqlDbType.VarChar)
+                Cmd.Parameters(17).Value = IIf(pKodeRestoran Is Nothing, DBNull.Value, pKodeRestoran)
+                Cmd.Parameters.Add("@pWaktuTibaRestoran", SqlDbType.DateTime)
+                Cmd.Parameters(18).Value = IIf(pWaktuTibaRestoran Is Nothing, DBNull.Value, pWaktuTibaRestoran)
+                Cmd.Parameters.Add("@pHarga", SqlDbType.Decimal)
+                Cmd.Parameters(19).Value = IIf(pHarga Is Nothing, DBNull.Value, pHarga)
+                Cmd.Parameters.Add("@pPotonganHarga", SqlDbType.Decimal)
+                Cmd.Parameters(20).Value = IIf(pPotonganHarga Is Nothing, DBNull.Value, pPotonganHarga)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 SqlTransObj.SqlCmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
@@ -438,8 +438,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -447,15 +447,15 @@ Public Class Process_Jadwal
 
     Public Function DeleteByKey(ByVal pKodePerjalanan As String) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalD
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalD
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -463,9 +463,9 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                MySQLCommand.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(0).Value = pKodePerjalanan
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Cmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
+                Cmd.Parameters(0).Value = pKodePerjalanan
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 SqlTransObj.SqlCmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
@@ -485,8 +485,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -494,15 +494,15 @@ Public Class Process_Jadwal
 
     Public Function DeleteFilter(ByVal Filter As String) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = String.Format(FProcess_JadwalDF, Filter)
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = String.Format(FProcess_JadwalDF, Filter)
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -510,7 +510,7 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 Dr = SqlTransObj.SqlCmd.ExecuteReader
@@ -528,8 +528,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -537,15 +537,15 @@ Public Class Process_Jadwal
 
     Public Function Truncate() As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalT
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalT
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -553,7 +553,7 @@ Public Class Process_Jadwal
         End If
         Try
             If SqlTransObj Is Nothing Then
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 Dr = SqlTransObj.SqlCmd.ExecuteReader
@@ -571,8 +571,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -581,15 +581,15 @@ Public Class Process_Jadwal
     Public Function BeginUpdate(ByVal pKodePerjalanan As String) As ExecutionResult
         pkKodePerjalanan = pKodePerjalanan
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalSK
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalSK
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -598,9 +598,9 @@ Public Class Process_Jadwal
 
         Try
             If SqlTransObj Is Nothing Then
-                MySQLCommand.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(0).Value = pKodePerjalanan
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Cmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
+                Cmd.Parameters(0).Value = pKodePerjalanan
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 SqlTransObj.SqlCmd.Parameters.Add("@pKodePerjalanan", SqlDbType.VarChar)
@@ -653,8 +653,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -665,16 +665,16 @@ Public Class Process_Jadwal
             Return New ExecutionResult
         End If
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
 
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = FProcess_JadwalU
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = FProcess_JadwalU
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -683,51 +683,51 @@ Public Class Process_Jadwal
         Try
             If SqlTransObj Is Nothing Then
                 GetDataByKey(pkKodePerjalanan)
-                MySQLCommand.Parameters.Add("@pkKodePerjalanan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(0).Value = pkKodePerjalanan
-                MySQLCommand.Parameters.Add("@ppkKodePerjalanan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(1).Value = UpdateRow.KodePerjalanan
-                MySQLCommand.Parameters.Add("@pKodeRute", SqlDbType.VarChar)
-                MySQLCommand.Parameters(2).Value = UpdateRow.KodeRute
-                MySQLCommand.Parameters.Add("@pKodeBus", SqlDbType.VarChar)
-                MySQLCommand.Parameters(3).Value = IIf(UpdateRow.KodeBus Is Nothing, DBNull.Value, UpdateRow.KodeBus)
-                MySQLCommand.Parameters.Add("@pKodeDriver", SqlDbType.VarChar)
-                MySQLCommand.Parameters(4).Value = IIf(UpdateRow.KodeDriver Is Nothing, DBNull.Value, UpdateRow.KodeDriver)
-                MySQLCommand.Parameters.Add("@pKodeKenek", SqlDbType.VarChar)
-                MySQLCommand.Parameters(5).Value = IIf(UpdateRow.KodeKenek Is Nothing, DBNull.Value, UpdateRow.KodeKenek)
-                MySQLCommand.Parameters.Add("@pWaktuKeberangkatan", SqlDbType.DateTime)
-                MySQLCommand.Parameters(6).Value = IIf(UpdateRow.WaktuKeberangkatan Is Nothing, DBNull.Value, UpdateRow.WaktuKeberangkatan)
-                MySQLCommand.Parameters.Add("@pWaktuSampai", SqlDbType.DateTime)
-                MySQLCommand.Parameters(7).Value = IIf(UpdateRow.WaktuSampai Is Nothing, DBNull.Value, UpdateRow.WaktuSampai)
-                MySQLCommand.Parameters.Add("@pCatatan", SqlDbType.VarChar)
-                MySQLCommand.Parameters(8).Value = IIf(UpdateRow.Catatan Is Nothing, DBNull.Value, UpdateRow.Catatan)
-                MySQLCommand.Parameters.Add("@pKodeDriver2", SqlDbType.VarChar)
-                MySQLCommand.Parameters(9).Value = IIf(UpdateRow.KodeDriver2 Is Nothing, DBNull.Value, UpdateRow.KodeDriver2)
-                MySQLCommand.Parameters.Add("@pStatus", SqlDbType.VarChar)
-                MySQLCommand.Parameters(10).Value = IIf(UpdateRow.Status Is Nothing, DBNull.Value, UpdateRow.Status)
-                MySQLCommand.Parameters.Add("@pCB", SqlDbType.VarChar)
-                MySQLCommand.Parameters(11).Value = IIf(UpdateRow.CB Is Nothing, DBNull.Value, UpdateRow.CB)
-                MySQLCommand.Parameters.Add("@pCO", SqlDbType.DateTime)
-                MySQLCommand.Parameters(12).Value = IIf(UpdateRow.CO Is Nothing, DBNull.Value, UpdateRow.CO)
-                MySQLCommand.Parameters.Add("@pMB", SqlDbType.VarChar)
-                MySQLCommand.Parameters(13).Value = IIf(UpdateRow.MB Is Nothing, DBNull.Value, UpdateRow.MB)
-                MySQLCommand.Parameters.Add("@pMO", SqlDbType.DateTime)
-                MySQLCommand.Parameters(14).Value = IIf(UpdateRow.MO Is Nothing, DBNull.Value, UpdateRow.MO)
-                MySQLCommand.Parameters.Add("@pOpenAPI", SqlDbType.VarChar)
-                MySQLCommand.Parameters(15).Value = IIf(UpdateRow.OpenAPI Is Nothing, DBNull.Value, UpdateRow.OpenAPI)
-                MySQLCommand.Parameters.Add("@pKodeJadwalRute", SqlDbType.VarChar)
-                MySQLCommand.Parameters(16).Value = IIf(UpdateRow.KodeJadwalRute Is Nothing, DBNull.Value, UpdateRow.KodeJadwalRute)
-                MySQLCommand.Parameters.Add("@pTripcode", SqlDbType.VarChar)
-                MySQLCommand.Parameters(17).Value = IIf(UpdateRow.Tripcode Is Nothing, DBNull.Value, UpdateRow.Tripcode)
-                MySQLCommand.Parameters.Add("@pKodeRestoran", SqlDbType.VarChar)
-                MySQLCommand.Parameters(18).Value = IIf(UpdateRow.KodeRestoran Is Nothing, DBNull.Value, UpdateRow.KodeRestoran)
-                MySQLCommand.Parameters.Add("@pWaktuTibaRestoran", SqlDbType.DateTime)
-                MySQLCommand.Parameters(19).Value = IIf(UpdateRow.WaktuTibaRestoran Is Nothing, DBNull.Value, UpdateRow.WaktuTibaRestoran)
-                MySQLCommand.Parameters.Add("@pHarga", SqlDbType.Decimal)
-                MySQLCommand.Parameters(20).Value = IIf(UpdateRow.Harga Is Nothing, DBNull.Value, UpdateRow.Harga)
-                MySQLCommand.Parameters.Add("@pPotonganHarga", SqlDbType.Decimal)
-                MySQLCommand.Parameters(21).Value = IIf(UpdateRow.PotonganHarga Is Nothing, DBNull.Value, UpdateRow.PotonganHarga)
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Cmd.Parameters.Add("@pkKodePerjalanan", SqlDbType.VarChar)
+                Cmd.Parameters(0).Value = pkKodePerjalanan
+                Cmd.Parameters.Add("@ppkKodePerjalanan", SqlDbType.VarChar)
+                Cmd.Parameters(1).Value = UpdateRow.KodePerjalanan
+                Cmd.Parameters.Add("@pKodeRute", SqlDbType.VarChar)
+                Cmd.Parameters(2).Value = UpdateRow.KodeRute
+                Cmd.Parameters.Add("@pKodeBus", SqlDbType.VarChar)
+                Cmd.Parameters(3).Value = IIf(UpdateRow.KodeBus Is Nothing, DBNull.Value, UpdateRow.KodeBus)
+                Cmd.Parameters.Add("@pKodeDriver", SqlDbType.VarChar)
+                Cmd.Parameters(4).Value = IIf(UpdateRow.KodeDriver Is Nothing, DBNull.Value, UpdateRow.KodeDriver)
+                Cmd.Parameters.Add("@pKodeKenek", SqlDbType.VarChar)
+                Cmd.Parameters(5).Value = IIf(UpdateRow.KodeKenek Is Nothing, DBNull.Value, UpdateRow.KodeKenek)
+                Cmd.Parameters.Add("@pWaktuKeberangkatan", SqlDbType.DateTime)
+                Cmd.Parameters(6).Value = IIf(UpdateRow.WaktuKeberangkatan Is Nothing, DBNull.Value, UpdateRow.WaktuKeberangkatan)
+                Cmd.Parameters.Add("@pWaktuSampai", SqlDbType.DateTime)
+                Cmd.Parameters(7).Value = IIf(UpdateRow.WaktuSampai Is Nothing, DBNull.Value, UpdateRow.WaktuSampai)
+                Cmd.Parameters.Add("@pCatatan", SqlDbType.VarChar)
+                Cmd.Parameters(8).Value = IIf(UpdateRow.Catatan Is Nothing, DBNull.Value, UpdateRow.Catatan)
+                Cmd.Parameters.Add("@pKodeDriver2", SqlDbType.VarChar)
+                Cmd.Parameters(9).Value = IIf(UpdateRow.KodeDriver2 Is Nothing, DBNull.Value, UpdateRow.KodeDriver2)
+                Cmd.Parameters.Add("@pStatus", SqlDbType.VarChar)
+                Cmd.Parameters(10).Value = IIf(UpdateRow.Status Is Nothing, DBNull.Value, UpdateRow.Status)
+                Cmd.Parameters.Add("@pCB", SqlDbType.VarChar)
+                Cmd.Parameters(11).Value = IIf(UpdateRow.CB Is Nothing, DBNull.Value, UpdateRow.CB)
+                Cmd.Parameters.Add("@pCO", SqlDbType.DateTime)
+                Cmd.Parameters(12).Value = IIf(UpdateRow.CO Is Nothing, DBNull.Value, UpdateRow.CO)
+                Cmd.Parameters.Add("@pMB", SqlDbType.VarChar)
+                Cmd.Parameters(13).Value = IIf(UpdateRow.MB Is Nothing, DBNull.Value, UpdateRow.MB)
+                Cmd.Parameters.Add("@pMO", SqlDbType.DateTime)
+                Cmd.Parameters(14).Value = IIf(UpdateRow.MO Is Nothing, DBNull.Value, UpdateRow.MO)
+                Cmd.Parameters.Add("@pOpenAPI", SqlDbType.VarChar)
+                Cmd.Parameters(15).Value = IIf(UpdateRow.OpenAPI Is Nothing, DBNull.Value, UpdateRow.OpenAPI)
+                Cmd.Parameters.Add("@pKodeJadwalRute", SqlDbType.VarChar)
+                Cmd.Parameters(16).Value = IIf(UpdateRow.KodeJadwalRute Is Nothing, DBNull.Value, UpdateRow.KodeJadwalRute)
+                Cmd.Parameters.Add("@pTripcode", SqlDbType.VarChar)
+                Cmd.Parameters(17).Value = IIf(UpdateRow.Tripcode Is Nothing, DBNull.Value, UpdateRow.Tripcode)
+                Cmd.Parameters.Add("@pKodeRestoran", SqlDbType.VarChar)
+                Cmd.Parameters(18).Value = IIf(UpdateRow.KodeRestoran Is Nothing, DBNull.Value, UpdateRow.KodeRestoran)
+                Cmd.Parameters.Add("@pWaktuTibaRestoran", SqlDbType.DateTime)
+                Cmd.Parameters(19).Value = IIf(UpdateRow.WaktuTibaRestoran Is Nothing, DBNull.Value, UpdateRow.WaktuTibaRestoran)
+                Cmd.Parameters.Add("@pHarga", SqlDbType.Decimal)
+                Cmd.Parameters(20).Value = IIf(UpdateRow.Harga Is Nothing, DBNull.Value, UpdateRow.Harga)
+                Cmd.Parameters.Add("@pPotonganHarga", SqlDbType.Decimal)
+                Cmd.Parameters(21).Value = IIf(UpdateRow.PotonganHarga Is Nothing, DBNull.Value, UpdateRow.PotonganHarga)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 SqlTransObj.SqlCmd.Parameters.Add("@pkKodePerjalanan", SqlDbType.VarChar)
@@ -789,8 +789,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
@@ -798,15 +798,15 @@ Public Class Process_Jadwal
 
     Public Function UpdateFilter(ByVal Filter As String, ByVal SetValues As String) As ExecutionResult
         Dim mExecResult As New ExecutionResult
-        Dim MySQLCommand As SqlCommand = Nothing
+        Dim Cmd As SqlCommand = Nothing
         Dim Dr As SqlDataReader = Nothing
         If SqlTransObj Is Nothing Then
-            MySQLCommand = New SqlCommand
-            MySQLCommand.Connection = New SqlConnection(ConnectionString)
-            MySQLCommand.CommandType = CommandType.Text
-            MySQLCommand.CommandTimeout = Common.CommandTimeout
-            MySQLCommand.CommandText = String.Format(FProcess_JadwalUF, Filter, SetValues)
-            MySQLCommand.Connection.Open()
+            Cmd = New SqlCommand
+            Cmd.Connection = New SqlConnection(ConnectionString)
+            Cmd.CommandType = CommandType.Text
+            Cmd.CommandTimeout = Common.CommandTimeout
+            Cmd.CommandText = String.Format(FProcess_JadwalUF, Filter, SetValues)
+            Cmd.Connection.Open()
         Else
             SqlTransObj.SqlCmd.CommandType = CommandType.Text
             SqlTransObj.SqlCmd.CommandTimeout = Common.CommandTimeout
@@ -815,7 +815,7 @@ Public Class Process_Jadwal
 
         Try
             If SqlTransObj Is Nothing Then
-                Dr = MySQLCommand.ExecuteReader(CommandBehaviour)
+                Dr = Cmd.ExecuteReader(CommandBehaviour)
             Else
                 SqlTransObj.SqlCmd.Parameters.Clear()
                 Dr = SqlTransObj.SqlCmd.ExecuteReader
@@ -833,8 +833,8 @@ Public Class Process_Jadwal
         End Try
         If Dr IsNot Nothing Then Dr.Close()
         If SqlTransObj Is Nothing Then
-            MySQLCommand.Connection.Close()
-            MySQLCommand.Dispose()
+            Cmd.Connection.Close()
+            Cmd.Dispose()
         End If
         LastExecutionResult = mExecResult
         Return mExecResult
