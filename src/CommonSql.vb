@@ -119,7 +119,6 @@ Public Class SqlRunnerEngine
 
                 For i = 0 To SqlDataReader.FieldCount - 1
                     If Not IsDBNull(SqlDataReader.GetValue(i)) Then
-                        Dim str As String = Convert.ToString(SqlDataReader.GetValue(i))
                         DataRowToInsert(i) = SqlDataReader.GetValue(i)
                     Else
                         DataRowToInsert(i) = DBNull.Value

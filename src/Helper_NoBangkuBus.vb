@@ -92,7 +92,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -140,7 +139,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -189,7 +187,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -239,7 +236,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -287,7 +283,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -303,20 +298,20 @@ Public Class Helper_NoBangkuBus
 
 		Try
 			If SqlTransObj Is Nothing Then
-				Dim p0 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				sqlComm.Parameters(0).Value = IIf( pNoUrut Is Nothing , System.DBNull.Value, pNoUrut )
-				Dim p1 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				sqlComm.Parameters(1).Value = IIf( pKodeTipeBus Is Nothing , System.DBNull.Value, pKodeTipeBus )
-				Dim p2 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				sqlComm.Parameters(2).Value = IIf( pNoBangku Is Nothing , System.DBNull.Value, pNoBangku )
 				sqlDr = sqlComm.ExecuteReader(CommandBehaviour)
 			Else
 				SqlTransObj.SqlCmd.Parameters.Clear()
-				Dim p0 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				SqlTransObj.SqlCmd.Parameters(0).Value = IIf( pNoUrut Is Nothing , System.DBNull.Value, pNoUrut )
-				Dim p1 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(1).Value = IIf( pKodeTipeBus Is Nothing , System.DBNull.Value, pKodeTipeBus )
-				Dim p2 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(2).Value = IIf( pNoBangku Is Nothing , System.DBNull.Value, pNoBangku )
 
 				'with transaction, execute here
@@ -347,7 +342,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -362,20 +356,20 @@ Public Class Helper_NoBangkuBus
 		End If
 		Try
 			If SqlTransObj Is Nothing Then
-				Dim p0 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				sqlComm.Parameters(0).Value = IIf( pNoUrut Is Nothing , System.DBNull.Value, pNoUrut )
-				Dim p1 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				sqlComm.Parameters(1).Value = IIf( pKodeTipeBus Is Nothing , System.DBNull.Value, pKodeTipeBus )
-				Dim p2 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				sqlComm.Parameters(2).Value = IIf( pNoBangku Is Nothing , System.DBNull.Value, pNoBangku )
 				sqlDr = sqlComm.ExecuteReader(CommandBehaviour)
 			Else
 				SqlTransObj.SqlCmd.Parameters.Clear()
-				Dim p0 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				SqlTransObj.SqlCmd.Parameters(0).Value = IIf( pNoUrut Is Nothing , System.DBNull.Value, pNoUrut )
-				Dim p1 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(1).Value = IIf( pKodeTipeBus Is Nothing , System.DBNull.Value, pKodeTipeBus )
-				Dim p2 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(2).Value = IIf( pNoBangku Is Nothing , System.DBNull.Value, pNoBangku )
 
 				'with transaction, execute here
@@ -406,7 +400,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -451,7 +444,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -495,7 +487,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -539,7 +530,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As String = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
@@ -592,7 +582,6 @@ Public Class Helper_NoBangkuBus
 	''' <remarks>Update row values can be set from UpdateRow property row: Helper_NoBangkuBus</remarks>
 	Public Function Update() As ExecutionResult 'Apabila tabel tidak mempunyai primary key maka update, delete dan getdatabykey dilarang 
 		Dim methodResult As New ExecutionResult()
-		Dim connStr As String = ConnectionString
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
 		If SqlTransObj Is Nothing Then
@@ -611,20 +600,20 @@ Public Class Helper_NoBangkuBus
 			If SqlTransObj Is Nothing Then
 				'without transaction, we will need to get the original row first
 				GetDataByKey()
-				Dim p0 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				sqlComm.Parameters(0).Value = IIf( CObj(UpdateRow.NoUrut) Is Nothing , System.DBNull.Value, UpdateRow.NoUrut )
-				Dim p1 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				sqlComm.Parameters(1).Value = UpdateRow.KodeTipeBus 
-				Dim p2 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				sqlComm.Parameters(2).Value = IIf( UpdateRow.NoBangku Is Nothing , System.DBNull.Value, UpdateRow.NoBangku )
 				sqlDr = sqlComm.ExecuteReader(CommandBehaviour)
 			Else
 				SqlTransObj.SqlCmd.Parameters.Clear()
-				Dim p0 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				SqlTransObj.SqlCmd.Parameters(0).Value = IIf( CObj(UpdateRow.NoUrut) Is Nothing , System.DBNull.Value, UpdateRow.NoUrut )
-				Dim p1 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(1).Value = UpdateRow.KodeTipeBus 
-				Dim p2 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(2).Value = IIf( UpdateRow.NoBangku Is Nothing , System.DBNull.Value, UpdateRow.NoBangku )
 				
 				'with transaction, execute here
@@ -653,7 +642,6 @@ Public Class Helper_NoBangkuBus
 	''' <remarks>Update row values can be set from UpdateRow property row: Helper_NoBangkuBus</remarks>
 	Public Function UpdateNoSelect() As ExecutionResult 'Apabila tabel tidak mempunyai primary key maka update, delete dan getdatabykey dilarang 
 		Dim methodResult As New ExecutionResult()
-		Dim connStr As String = ConnectionString
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
 		If SqlTransObj Is Nothing Then
@@ -671,20 +659,20 @@ Public Class Helper_NoBangkuBus
 		Try
 			If SqlTransObj Is Nothing Then
 				GetDataByKey()
-				Dim p0 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				sqlComm.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				sqlComm.Parameters(0).Value = IIf( CObj(UpdateRow.NoUrut) Is Nothing , System.DBNull.Value, UpdateRow.NoUrut )
-				Dim p1 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				sqlComm.Parameters(1).Value = UpdateRow.KodeTipeBus 
-				Dim p2 As SqlClient.SqlParameter = sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				sqlComm.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				sqlComm.Parameters(2).Value = IIf( UpdateRow.NoBangku Is Nothing , System.DBNull.Value, UpdateRow.NoBangku )
 				sqlDr = sqlComm.ExecuteReader(CommandBehaviour)
 			Else
 				SqlTransObj.SqlCmd.Parameters.Clear()
-				Dim p0 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoUrut", SqlDbType.Int)
 				SqlTransObj.SqlCmd.Parameters(0).Value = IIf( CObj(UpdateRow.NoUrut) Is Nothing , System.DBNull.Value, UpdateRow.NoUrut )
-				Dim p1 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pKodeTipeBus", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(1).Value = UpdateRow.KodeTipeBus 
-				Dim p2 As SqlClient.SqlParameter = SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
+				SqlTransObj.SqlCmd.Parameters.Add("@pNoBangku", SqlDbType.VarChar)
 				SqlTransObj.SqlCmd.Parameters(2).Value = IIf( UpdateRow.NoBangku Is Nothing , System.DBNull.Value, UpdateRow.NoBangku )
 				
 				'with transaction, execute here
@@ -719,7 +707,6 @@ Public Class Helper_NoBangkuBus
 		Dim methodResult As New ExecutionResult()
 		Dim sqlComm As SqlClient.SqlCommand = Nothing
 		Dim sqlDr As SqlClient.SqlDataReader = Nothing
-		Dim connStr As string = ConnectionString
 		If SqlTransObj Is Nothing Then
 			sqlComm = New SqlClient.SqlCommand
 			sqlComm.Connection = New SqlClient.SqlConnection(ConnectionString)
