@@ -25,13 +25,13 @@ Partial Public Class Service1
 
             Dim SqlRunner_ = New SqlRunnerEngine(ConnectionString)
             Dim Script_ = ""
-            Dim Another As String = ""
+            Dim AgentRouteFilter As String = ""
 
             'Query Jadwal
             If appId = "Red Bus" Then
                 ' This limits the pickup and destination subqueries to routes assigned to this
                 ' agent code. The same code is passed to GETLEFTSEATNEW in search.
-                Another = " AND KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
+                AgentRouteFilter = " AND KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
             End If
 
 
@@ -41,11 +41,11 @@ Partial Public Class Service1
                 ' Pickup points are gathered in Tbl first. A destination point is added only if
                 ' its name is not already in Tbl, so a place that is both appears once, with its
                 ' pickup address.
-                Script_ = "With Tbl As ( SELECT KodeKota, PickupPoint PointName, Region, AlamatPickupPoint Address FROM Administration_PickupPoint P INNER JOIN Administration_City C ON C.NamaKota=P.PickupPoint WHERE KodePickup IN (SELECT KodePickup FROM Administration_RuteLayanan_Pickup WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & Another & ")) " + _
+                Script_ = "With Tbl As ( SELECT KodeKota, PickupPoint PointName, Region, AlamatPickupPoint Address FROM Administration_PickupPoint P INNER JOIN Administration_City C ON C.NamaKota=P.PickupPoint WHERE KodePickup IN (SELECT KodePickup FROM Administration_RuteLayanan_Pickup WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & AgentRouteFilter & ")) " + _
                           "SELECT * FROM Tbl " + _
                           "UNION SELECT KodeKota, DestinationPoint PointName, Region, AlamatDestinationPoint Address " + _
                           "FROM Administration_DestinationPoint D INNER JOIN Administration_City C ON C.NamaKota=D.DestinationPoint " + _
-                          "WHERE KodeDestinasi IN (SELECT KodeDestinasi FROM Administration_RuteLayanan_Destination WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & Another & ") AND DestinationPoint NOT IN (SELECT PointName FROM Tbl)"
+                          "WHERE KodeDestinasi IN (SELECT KodeDestinasi FROM Administration_RuteLayanan_Destination WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & AgentRouteFilter & ") AND DestinationPoint NOT IN (SELECT PointName FROM Tbl)"
             ElseIf RouteId = "JR" Then
                 ' JR rows come from the route's origin and destination cities with an empty
                 ' Address, de-duplicated by KodeKota.
@@ -60,12 +60,12 @@ Partial Public Class Service1
                 ' The GM and JR lists are de-duplicated separately: by name against Tbl, and by
                 ' KodeKota against TblJR. Across the two lists, UNION drops only rows equal in
                 ' every column, so a city in both appears twice when its Address differs.
-                Script_ = "With Tbl As ( SELECT KodeKota, PickupPoint PointName, Region, AlamatPickupPoint Address FROM Administration_PickupPoint P INNER JOIN Administration_City C ON C.NamaKota=P.PickupPoint WHERE KodePickup IN (SELECT KodePickup FROM Administration_RuteLayanan_Pickup WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & Another & ")), " + _
+                Script_ = "With Tbl As ( SELECT KodeKota, PickupPoint PointName, Region, AlamatPickupPoint Address FROM Administration_PickupPoint P INNER JOIN Administration_City C ON C.NamaKota=P.PickupPoint WHERE KodePickup IN (SELECT KodePickup FROM Administration_RuteLayanan_Pickup WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & AgentRouteFilter & ")), " + _
                           "TblJR As ( SELECT KodeKota, NamaKota PointName, Region, '' Address FROM Administration_RuteLayanan P INNER JOIN Administration_City C ON C.KodeKota=P.Origin WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BJR%')) " + _
                           "SELECT * FROM Tbl " + _
                           "UNION SELECT KodeKota, DestinationPoint PointName, Region, AlamatDestinationPoint Address " + _
                           "FROM Administration_DestinationPoint D INNER JOIN Administration_City C ON C.NamaKota=D.DestinationPoint " + _
-                          "WHERE KodeDestinasi IN (SELECT KodeDestinasi FROM Administration_RuteLayanan_Destination WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & Another & ") AND DestinationPoint NOT IN (SELECT PointName FROM Tbl)" + _
+                          "WHERE KodeDestinasi IN (SELECT KodeDestinasi FROM Administration_RuteLayanan_Destination WHERE KodeRute IN (SELECT DISTINCT KodeRute FROM Process_Jadwal WHERE OpenAPI='Yes' AND Status='Open' AND KodePerjalanan LIKE 'BS%') AND OpenAPI='Yes'" & AgentRouteFilter & ") AND DestinationPoint NOT IN (SELECT PointName FROM Tbl)" + _
                           "UNION SELECT * FROM TblJR " + _
                           "UNION SELECT KodeKota, NamaKota PointName, Region, '' Address " + _
                           "FROM Administration_RuteLayanan D INNER JOIN Administration_City C ON C.KodeKota=D.Destination " + _
@@ -121,9 +121,9 @@ Partial Public Class Service1
             Dim Query As String = ""
 
             'Query Tripcode
-            Dim Another As String = ""
+            Dim AgentRouteFilter As String = ""
             If appId = "Red Bus" Then
-                Another = " AND J.KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
+                AgentRouteFilter = " AND J.KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
                 ' This branch joins every pickup and drop-off point of the route, so one tripcode
                 ' can appear once per pickup and drop-off pair. Here Origin and Destination hold
                 ' the points' city codes, and OriginCity and DestinationCity hold the point names.
@@ -138,7 +138,7 @@ Partial Public Class Service1
                         " INNER JOIN Administration_City DC ON DC.KodeKota=R.Destination" +
                         " INNER JOIN Administration_City PPC ON PPC.NamaKota=PP.PickupPoint" +
                         " INNER JOIN Administration_City DPC ON DPC.NamaKota=DP.DestinationPoint" +
-                        " WHERE J.OpenAPI='Yes' AND J.Status='Open'" & Another &
+                        " WHERE J.OpenAPI='Yes' AND J.Status='Open'" & AgentRouteFilter &
                         IIf(RouteId = "GM", "And KodePerjalanan LIKE 'BS%'", IIf(RouteId = "JR", "And KodePerjalanan LIKE 'BJR%'", ""))
             Else
                 ' RIGHT(KodeTipeBus,2) takes the capacity from the last two characters of the bus
@@ -218,13 +218,13 @@ Partial Public Class Service1
 
             Dim sqlRunner As SqlRunnerEngine = New SqlRunnerEngine(ConnectionString)
             Dim Query As String = ""
-            Dim Another As String = ""
+            Dim AgentRouteFilter As String = ""
             If appId = "Red Bus" Then
-                Another = "AND KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
+                AgentRouteFilter = "AND KodeRute IN (SELECT KodeRute FROM Administration_AgentRoute WHERE KodeAgen='RDB0000') "
             End If
             If RouteId = "GM" Then
                 'Jadwal --> Select Cache Data dari ViewJadwal
-                Query = String.Format("SELECT TanggalBerangkat, WaktuBerangkat, TanggalSampai, WaktuSampai, KapasitasPenumpang, dbo.GETLEFTSEATNEW(KodePerjalanan,'" & KodeAgen & "') SisaBangku, KodeTipeBus, Harga, Tripcode, KodePerjalanan, KodePickup, KodeDestinasi FROM ViewJadwal WHERE TanggalBerangkat='{0}' AND Pickup='{1}' AND Destinasi='{2}' AND KodePerjalanan LIKE 'BS%' {3}", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"), Another)
+                Query = String.Format("SELECT TanggalBerangkat, WaktuBerangkat, TanggalSampai, WaktuSampai, KapasitasPenumpang, dbo.GETLEFTSEATNEW(KodePerjalanan,'" & KodeAgen & "') SisaBangku, KodeTipeBus, Harga, Tripcode, KodePerjalanan, KodePickup, KodeDestinasi FROM ViewJadwal WHERE TanggalBerangkat='{0}' AND Pickup='{1}' AND Destinasi='{2}' AND KodePerjalanan LIKE 'BS%' {3}", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"), AgentRouteFilter)
             ElseIf RouteId = "JR" Then
                 ' JR arrival is departure plus two hours, so 08:30 gives 10:30. The price is Harga
                 ' minus PotonganHarga with nulls taken as 0, so 150000 - 20000 = 130000. Only
@@ -239,9 +239,9 @@ Partial Public Class Service1
                         "WHERE FORMAT(JD.WaktuKeberangkatan,'yyyy-MM-dd')='{0}' AND PC.KodeKota='{1}' AND DC.KodeKota='{2}' AND JD.OpenAPI='Yes' AND JD.Status='Open' AND JD.KodePerjalanan LIKE 'BJR%' AND JD.WaktuKeberangkatan > GETDATE()", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"))
             ElseIf RouteId = "GM-JR" Then
                 ' The space before {3} keeps the BS condition apart from the UNION appended next
-                ' when Another is empty. Another is applied only to this BS half, so the agent
-                ' route filter never limits BJR trips.
-                Query = String.Format("SELECT TanggalBerangkat, WaktuBerangkat, TanggalSampai, WaktuSampai, KapasitasPenumpang, dbo.GETLEFTSEATNEW(KodePerjalanan,'" & KodeAgen & "') SisaBangku, KodeTipeBus, Harga, Tripcode, KodePerjalanan, KodePickup, KodeDestinasi FROM ViewJadwal WHERE TanggalBerangkat='{0}' AND Pickup='{1}' AND Destinasi='{2}' AND KodePerjalanan LIKE 'BS%' {3}", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"), Another)
+                ' when AgentRouteFilter is empty. AgentRouteFilter is applied only to this BS half,
+                ' so the agent route filter never limits BJR trips.
+                Query = String.Format("SELECT TanggalBerangkat, WaktuBerangkat, TanggalSampai, WaktuSampai, KapasitasPenumpang, dbo.GETLEFTSEATNEW(KodePerjalanan,'" & KodeAgen & "') SisaBangku, KodeTipeBus, Harga, Tripcode, KodePerjalanan, KodePickup, KodeDestinasi FROM ViewJadwal WHERE TanggalBerangkat='{0}' AND Pickup='{1}' AND Destinasi='{2}' AND KodePerjalanan LIKE 'BS%' {3}", Replace(input_.departure_date, "'", "''"), Replace(input_.pickup_point, "'", "''"), Replace(input_.dropoff_point, "'", "''"), AgentRouteFilter)
                 ' Both halves of this UNION must keep the same twelve columns in the same order,
                 ' because the rows are mapped by these names below. UNION also drops rows that are
                 ' equal in every column.
